@@ -1,0 +1,57 @@
+Partial Class frmSetting
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents panCommMail As System.Windows.Forms.Panel
+    Friend WithEvents txtShareFolderSetting As System.Windows.Forms.TextBox
+    Friend WithEvents txtShareFolderLog As System.Windows.Forms.TextBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents panCheck As System.Windows.Forms.Panel
+    Friend WithEvents chkCount As System.Windows.Forms.CheckBox
+    Friend WithEvents chkMinute As System.Windows.Forms.CheckBox
+    Friend WithEvents chkPageingFile As System.Windows.Forms.CheckBox
+    Friend WithEvents chkOther As System.Windows.Forms.CheckBox
+    Friend WithEvents chkDriveC As System.Windows.Forms.CheckBox
+    Friend WithEvents chkNWReceived As System.Windows.Forms.CheckBox
+    Friend WithEvents chkNWSend As System.Windows.Forms.CheckBox
+    Friend WithEvents chkMemory As System.Windows.Forms.CheckBox
+    Friend WithEvents chkCPU As System.Windows.Forms.CheckBox
+    Friend WithEvents lblTitleComm As System.Windows.Forms.Label
+    Friend WithEvents lblComm As System.Windows.Forms.Label
+    Friend WithEvents lblIndividual As System.Windows.Forms.Label
+    Friend WithEvents cmdClose As System.Windows.Forms.Button
+    Friend WithEvents cmdUpdate As System.Windows.Forms.Button
+    Friend WithEvents Label44 As System.Windows.Forms.Label
+    Friend WithEvents TxtSMTPPort As System.Windows.Forms.TextBox
+    Friend WithEvents Label43 As System.Windows.Forms.Label
+    Friend WithEvents ChkSMTPSSL As System.Windows.Forms.CheckBox
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents TxtFromMailAddr As System.Windows.Forms.TextBox
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents CmdSendTest As System.Windows.Forms.Button
+    Friend WithEvents TxtSendtoMailAddr As System.Windows.Forms.TextBox
+    Friend WithEvents TxtSMTPPass As System.Windows.Forms.TextBox
+    Friend WithEvents TxtSMTPUser As System.Windows.Forms.TextBox
+    Friend WithEvents TxtSMTPAddr As System.Windows.Forms.TextBox
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents Label23 As System.Windows.Forms.Label
+    Friend WithEvents lblChange As System.Windows.Forms.Label
+    Friend WithEvents txtCPU As System.Windows.Forms.TextBox
+    Friend WithEvents txtMemory As System.Windows.Forms.TextBox
+    Friend WithEvents txtNWSend As System.Windows.Forms.TextBox
+End Class

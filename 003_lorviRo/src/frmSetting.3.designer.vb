@@ -1,0 +1,51 @@
+Partial Class frmSetting
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents txtNWReceived As System.Windows.Forms.TextBox
+    Friend WithEvents txtDriveC As System.Windows.Forms.TextBox
+    Friend WithEvents txtDriveOther As System.Windows.Forms.TextBox
+    Friend WithEvents txtPageingFile As System.Windows.Forms.TextBox
+    Friend WithEvents txtMinute As System.Windows.Forms.TextBox
+    Friend WithEvents txtCount As System.Windows.Forms.TextBox
+    Friend WithEvents txtDiskC_GB As System.Windows.Forms.TextBox
+    Friend WithEvents txtDISKOther_GB As System.Windows.Forms.TextBox
+    Friend WithEvents lstServiceAll As System.Windows.Forms.ListBox
+    Friend WithEvents lstServiceSelect As System.Windows.Forms.ListBox
+    Friend WithEvents cmdAdd1 As System.Windows.Forms.Button
+    Friend WithEvents cmdDel1 As System.Windows.Forms.Button
+    Friend WithEvents cmdDelAll As System.Windows.Forms.Button
+    Friend WithEvents lstErr As System.Windows.Forms.ListBox
+    Friend WithEvents cmdCloseErr As System.Windows.Forms.Button
+    Friend WithEvents cmdChkUnSelectAll As System.Windows.Forms.Button
+    Friend WithEvents objToolTip As System.Windows.Forms.ToolTip
+    Friend WithEvents cmdChkSelectAll As System.Windows.Forms.Button
+    Friend WithEvents lblMessage As System.Windows.Forms.Label
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents Label25 As System.Windows.Forms.Label
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents panService As System.Windows.Forms.Panel
+    Friend WithEvents objStatusBar As System.Windows.Forms.StatusStrip
+    Friend WithEvents lblMessageStatus As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents chkMailSend As System.Windows.Forms.CheckBox
+    Friend WithEvents lblNoSendMail As System.Windows.Forms.Label
+    Friend WithEvents lblSendMailOK As System.Windows.Forms.Label
+    Friend WithEvents txtLanSpeedMaxMB As System.Windows.Forms.TextBox
+    Friend WithEvents Label27 As System.Windows.Forms.Label
+    Friend WithEvents Label28 As System.Windows.Forms.Label
+    Friend WithEvents chkLanSpeedMaxMB As System.Windows.Forms.CheckBox
+    Friend WithEvents txtDiskIO As System.Windows.Forms.TextBox
+    Friend WithEvents Label29 As System.Windows.Forms.Label
+    Friend WithEvents chkDiskIO As System.Windows.Forms.CheckBox
+    Friend WithEvents Label30 As System.Windows.Forms.Label
+    Friend WithEvents txtLogDeleteMonth As System.Windows.Forms.TextBox
+    Friend WithEvents lblServiceNum As System.Windows.Forms.Label
+    Friend WithEvents cmdSettingMail As System.Windows.Forms.Button
+    Friend WithEvents cmdSettingService As System.Windows.Forms.Button
+    Friend WithEvents chkCommMail As System.Windows.Forms.CheckBox
+    Friend WithEvents Label31 As System.Windows.Forms.Label
+    Friend WithEvents Label32 As System.Windows.Forms.Label
+    Friend WithEvents Label33 As System.Windows.Forms.Label
+    Friend WithEvents Label34 As System.Windows.Forms.Label
+    Friend WithEvents txtDiskIOHour As System.Windows.Forms.TextBox
+    Friend WithEvents txtDriveCHour As System.Windows.Forms.TextBox
+End Class
