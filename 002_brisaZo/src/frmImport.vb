@@ -93,8 +93,8 @@ Public Class frmImport
     Private Sub txtFolderImport_DragDrop(sender As Object, e As DragEventArgs) Handles txtFolderImport.DragDrop
         '単一のファイルであることを確認する
         Dim files() As String = CType(e.Data.GetData(DataFormats.FileDrop), String())
-        ' Only the type is needed here. The value is replaced from the dropped item below.
-        Dim attr = IO.File.GetAttributes("C:\")
+        ' Only the type is declared here. The value is read from the dropped item below.
+        Dim attr As FileAttributes
         Dim strMsg As String = ""
         Dim bolEnabled As Boolean = False
         Application.DoEvents()

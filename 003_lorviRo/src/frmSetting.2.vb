@@ -356,7 +356,7 @@ Partial Public Class frmSetting
     'drag and drop() 
     Private Sub txtShareFolderLog_DragDrop(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles txtShareFolderLog.DragDrop
         Dim strDropPass() As String = CType(e.Data.GetData(DataFormats.FileDrop), String())   'path
-        Dim FileAtt As System.IO.FileAttributes = System.IO.File.GetAttributes("C:\")
+        Dim FileAtt As System.IO.FileAttributes
         Dim strMsg As String = ""
         Dim bolOK As Boolean = False
 
@@ -403,7 +403,7 @@ Partial Public Class frmSetting
     End Sub
     Private Sub txtShareFolderSetting_DragDrop(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles txtShareFolderSetting.DragDrop
         Dim strDropPass() As String = CType(e.Data.GetData(DataFormats.FileDrop), String())   'path
-        Dim FileAtt As System.IO.FileAttributes = System.IO.File.GetAttributes("C:\")
+        Dim FileAtt As System.IO.FileAttributes
         Dim strMsg As String = ""
         Dim bolOK As Boolean = False
 
@@ -472,19 +472,19 @@ Partial Public Class frmSetting
         Return
     End Sub
 
-    Private Sub TextBoxHour_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtDiskIOHour.KeyPress, txtDriveCHour.KeyPress
+    Private Sub TextBoxHour_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtDiskIOHour.KeyPress, txtDriveCHour.KeyPress, txtCPUHour.KeyPress, txtMemoryHour.KeyPress, txtNWSendHour.KeyPress, txtNWReceivedHour.KeyPress
         If e.KeyChar = ChrW(13) Or e.KeyChar = ChrW(27) Then e.Handled = True     'Enter, Esc
         Return
     End Sub
 
-    Private Sub TextBoxMinute_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub TextBoxMinute_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtCPUMinute.KeyPress, txtMemoryMinute.KeyPress, txtNWSendMinute.KeyPress, txtNWReceivedMinute.KeyPress, txtDiskIOMinute.KeyPress, txtDriveCMinute.KeyPress
         If e.KeyChar = ChrW(13) Or e.KeyChar = ChrW(27) Then e.Handled = True     'Enter, Esc
         Return
     End Sub
 
     'MainTextBoxTextChanged()        
     Private Sub TextBoxAll_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtDISKOther_GB.TextChanged, txtDiskC_GB.TextChanged, txtDiskIO.TextChanged, txtDriveC.TextChanged, txtDriveOther.TextChanged, txtLanSpeedMaxMB.TextChanged, txtMemory.TextChanged, txtNWReceived.TextChanged, txtNWSend.TextChanged, txtPageingFile.TextChanged, _
-            txtCPU.TextChanged, txtCount.TextChanged, txtMinute.TextChanged, txtLogDeleteMonth.TextChanged, TxtFromMailAddr.TextChanged, TxtSendtoMailAddr.TextChanged, TxtSMTPAddr.TextChanged, TxtSMTPPass.TextChanged, TxtSMTPPort.TextChanged, TxtSMTPUser.TextChanged
+            txtCPU.TextChanged, txtCount.TextChanged, txtMinute.TextChanged, txtLogDeleteMonth.TextChanged, TxtFromMailAddr.TextChanged, TxtSendtoMailAddr.TextChanged, TxtSMTPAddr.TextChanged, TxtSMTPPass.TextChanged, TxtSMTPPort.TextChanged, TxtSMTPUser.TextChanged, txtSubjectString.TextChanged
 
         ' Edits are ignored while values are being loaded or set in code, and when no enabled
         ' control has focus, so only user typing marks the form as changed.
@@ -503,7 +503,7 @@ Partial Public Class frmSetting
 
     End Sub
 
-    Private Sub TextBoxHour_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtDiskIOHour.TextChanged, txtDriveCHour.TextChanged
+    Private Sub TextBoxHour_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtDiskIOHour.TextChanged, txtDriveCHour.TextChanged, txtCPUHour.TextChanged, txtMemoryHour.TextChanged, txtNWSendHour.TextChanged, txtNWReceivedHour.TextChanged
 
         If mbolReadData = True Then Exit Sub            '参照中
         If mbolTextValueChange = True Then Exit Sub     'MaskedEditBox変更
@@ -521,7 +521,7 @@ Partial Public Class frmSetting
 
     End Sub
 
-    Private Sub TextBoxMinute_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBoxMinute_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtCPUMinute.TextChanged, txtMemoryMinute.TextChanged, txtNWSendMinute.TextChanged, txtNWReceivedMinute.TextChanged, txtDiskIOMinute.TextChanged, txtDriveCMinute.TextChanged
 
         If mbolReadData = True Then Exit Sub            '参照中
         If mbolTextValueChange = True Then Exit Sub     'MaskedEditBox変更
@@ -579,7 +579,7 @@ Partial Public Class frmSetting
     End Sub
 
     '「txtDiskIOHour, txtDriveCHour」フォーカスを取得 
-    Private Sub TextBoxHour_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtDiskIOHour.GotFocus, txtDriveCHour.GotFocus
+    Private Sub TextBoxHour_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtDiskIOHour.GotFocus, txtDriveCHour.GotFocus, txtCPUHour.GotFocus, txtMemoryHour.GotFocus, txtNWSendHour.GotFocus, txtNWReceivedHour.GotFocus
         Dim strName As String = ""
         Dim Flag As Boolean = True
 
@@ -613,7 +613,7 @@ Partial Public Class frmSetting
 
     End Sub
 
-    Private Sub TextBoxMinute_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBoxMinute_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtCPUMinute.GotFocus, txtMemoryMinute.GotFocus, txtNWSendMinute.GotFocus, txtNWReceivedMinute.GotFocus, txtDiskIOMinute.GotFocus, txtDriveCMinute.GotFocus
         Dim strName As String = ""
         Dim Flag As Boolean = True
 
