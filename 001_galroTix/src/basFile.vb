@@ -96,14 +96,10 @@ Public Module basFile
         End Try
     End Function
 
+    ' Without bolOverwrite an existing strTo makes the move, and so the rename, fail.
     Public Function pFileRename(ByVal strFrom As String, ByVal strTo As String, ByVal bolOverwrite As Boolean) As basComm.eRetCode
-        Try
-            If bolOverwrite AndAlso File.Exists(strTo) Then File.Delete(strTo)
-            File.Move(strFrom, strTo)
-            Return basComm.eRetCode.ok
-        Catch ex As Exception
-            Return basComm.eRetCode.failed
-        End Try
+        If bolOverwrite Then pFileDelete(strTo, "")
+        Return pFileMove(strFrom, strTo)
     End Function
 
     'フォルダを中身ごと削除する
