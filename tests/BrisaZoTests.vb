@@ -8,7 +8,7 @@ Public Class BrisaZoTests
     <OneTimeSetUp>
     Public Sub MakeLogFiles()
         Dim strPath As String = pNewRunFolder()
-        pWriteSetting(strPath, "iniSettinglo.txt", pQUIET)
+        pWriteSetting(strPath, "iniSettinglo.txt", pQUIET.Concat({"DISK_OTHER_LIMIT_GB:100000"}).ToArray())
         pRunGalroTix(strPath)
         mLogFolder = Path.Combine(strPath, "Log", Now.ToString("yyyyMM"))
     End Sub
@@ -70,6 +70,8 @@ Public Class BrisaZoTests
         Dim frm As brisaZo.frmImport = Import(mLogFolder)
         Assert.That(Count("T_BASE"), [Is].EqualTo(DataLines("logBase")))
         Assert.That(Count("T_DISK"), [Is].EqualTo(DataLines("logDisk")))
+        Assert.That(pQuery(Path.Combine(pPathBase, "Setting", "datGalroTixAll.MDB"), "SELECT OverDriveC_GBflg, OverDriveC_Parflg, OverDriveOther_GBflg, OverDriveOther_Parflg FROM T_BASE")(0),
+                    [Is].EqualTo({"0", "0", "1", "0"}))
         Dim lstNames As List(Of Object()) = pQuery(Path.Combine(pPathBase, "Setting", "datGalroTixAll.MDB"), "SELECT file_name FROM HIS_IMPORT_FILE ORDER BY file_name")
         Assert.That(lstNames.Select(Function(r) r(0)), [Is].EqualTo(Directory.GetFiles(mLogFolder).Select(Function(f) Path.GetFileName(f).ToUpper).OrderBy(Function(f) f, StringComparer.Ordinal)))
         Assert.That(pCtrl(Of ListBox)(frm, "lstLog").Items.Cast(Of String).Any(Function(s) s.Contains("File : ")), [Is].True)

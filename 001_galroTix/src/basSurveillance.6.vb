@@ -214,6 +214,15 @@ Partial Module basSurveillance
                         infDataRecInsert.sgnNWReceivedPar = pIn2Number(dr.Item("network_received_par"))
                         infDataRecInsert.sgnNWSendMB = pIn2Number(dr.Item("network_send_mb"))
                         infDataRecInsert.sgnNWReveivedMB = pIn2Number(dr.Item("network_received_mb"))
+                        infDataRecInsert.int02ThresholdOverCPUflg = pIn2Number(dr.Item("ThresholdOverCPUflg"))
+                        infDataRecInsert.int03ThresholdOverMemoryflg = pIn2Number(dr.Item("ThresholdOverMemoryflg"))
+                        infDataRecInsert.int04ThresholdOverNWSendflg = pIn2Number(dr.Item("ThresholdOverNWSendflg"))
+                        infDataRecInsert.int05ThresholdOverNWReceivedflg = pIn2Number(dr.Item("ThresholdOverNWReceivedflg"))
+                        infDataRecInsert.int06ThresholdOverDiskIOflg = pIn2Number(dr.Item("ThresholdOverDiskIOflg"))
+                        infDataRecInsert.int10ThresholdOverDriveC_Parflg = pIn2Number(dr.Item("ThresholdOverDriveC_Parflg"))
+                        infDataRecInsert.int11ThresholdOverDriveOther_Parflg = pIn2Number(dr.Item("ThresholdOverDriveOther_Parflg"))
+                        infDataRecInsert.int12ThresholdOverDriveC_GBflg = pIn2Number(dr.Item("ThresholdOverDriveC_GBflg"))
+                        infDataRecInsert.int13ThresholdOverDriveOther_GBflg = pIn2Number(dr.Item("ThresholdOverDriveOther_GBflg"))
 
                         ' datlatest also takes the window start. It is written back only by the
                         ' status update after a successful send.

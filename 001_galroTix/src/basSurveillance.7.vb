@@ -403,10 +403,10 @@ Partial Module basSurveillance
             strWK = strWK & vbTab & infPC.int04ThresholdOverNWSendflg.ToString(mFORMAT_NUM0)
             strWK = strWK & vbTab & infPC.int05ThresholdOverNWReceivedflg.ToString(mFORMAT_NUM0)
             strWK = strWK & vbTab & infPC.int06ThresholdOverDiskIOflg.ToString(mFORMAT_NUM0)
-            strWK = strWK & vbTab & infPC.int10ThresholdOverDriveC_Parflg.ToString(mFORMAT_NUM0)
-            strWK = strWK & vbTab & infPC.int11ThresholdOverDriveOther_Parflg.ToString(mFORMAT_NUM0)
             strWK = strWK & vbTab & infPC.int12ThresholdOverDriveC_GBflg.ToString(mFORMAT_NUM0)
+            strWK = strWK & vbTab & infPC.int10ThresholdOverDriveC_Parflg.ToString(mFORMAT_NUM0)
             strWK = strWK & vbTab & infPC.int13ThresholdOverDriveOther_GBflg.ToString(mFORMAT_NUM0)
+            strWK = strWK & vbTab & infPC.int11ThresholdOverDriveOther_Parflg.ToString(mFORMAT_NUM0)
 
             sw.WriteLine(strWK)
             sw.Close()
