@@ -45,12 +45,31 @@ Public Class GalroTixTests
     End Sub
 
     <Test>
-    Public Sub Rule_DriveLimitsFlagTheDiskRowAndTheOtherDriveFlags()
-        pWriteSetting(mPath, "iniSettinglo.txt", pQUIET.Concat({"DISK_OTHER_LIMIT_GB:100000", "DISK_OTHER_PAR:0"}).ToArray())
+    Public Sub G3_ListedServicesStoredAndLoggedWithTheirFlags()
+        Dim strStopped As String = pServices().First(Function(s) Not s.Value).Key
+        pWriteSetting(mPath, "listService.txt", strStopped, "noSuchService")
+        ' The service step waits until the machine has been up 5 minutes.
+        Dim dblUp As Double = Double.Parse(File.ReadAllText("/proc/uptime").Split(" "c)(0), Globalization.CultureInfo.InvariantCulture)
+        If dblUp < 305 Then Threading.Thread.Sleep(CInt((305 - dblUp) * 1000))
         pRunGalroTix(mPath)
-        Dim strDb As String = pDbFile(mPath)
-        Assert.That(pScalar(strDb, "SELECT MIN(ThresholdOverDriveGBflg * ThresholdOverDriveParflg) FROM 監視データディスク"), [Is].EqualTo("1"))
-        Assert.That(pQuery(strDb, "SELECT ThresholdOverDriveOther_GBflg, ThresholdOverDriveOther_Parflg, ThresholdOverDriveC_GBflg FROM 監視データ基本")(0), [Is].EqualTo({"1", "1", "0"}))
+        Assert.That(pQuery(pDbFile(mPath), "SELECT RTRIM(service_name), stat_flg, install_service_flg FROM 監視データサービス ORDER BY install_service_flg DESC"),
+                    [Is].EqualTo({New Object() {strStopped.ToLower, "0", "1"}, New Object() {"nosuchservice", "0", "0"}}))
+        Dim strLog As String = Path.Combine(mPath, "Log", Now.ToString("yyyyMM"), Now.ToString("yyyyMMdd") & "_logService_" & Environment.MachineName & ".csv")
+        ' The names are stored and logged with a trailing space.
+        Assert.That(File.ReadAllText(strLog, pSJIS), Does.Contain(vbTab & strStopped.ToLower & " " & vbTab & "0" & vbTab & "1").And.Contain(vbTab & "nosuchservice " & vbTab & "0" & vbTab & "0"))
+    End Sub
+
+    ' The sample's flags reach the base log line under the headers that name them.
+    <Test>
+    Public Sub Rule_OtherDriveLimitFlagsTheDiskRowAndTheBaseLogLine()
+        pWriteSetting(mPath, "iniSettinglo.txt", pQUIET.Concat({"DISK_OTHER_LIMIT_GB:100000"}).ToArray())
+        pRunGalroTix(mPath)
+        Assert.That(pScalar(pDbFile(mPath), "SELECT MIN(ThresholdOverDriveGBflg) FROM 監視データディスク"), [Is].EqualTo("1"))
+        Dim strLines() As String = File.ReadAllLines(Path.Combine(mPath, "Log", Now.ToString("yyyyMM"), Now.ToString("yyyyMMdd") & "_logBase_" & Environment.MachineName & ".csv"), pSJIS)
+        Dim strHead() As String = strLines(0).Split(vbTab(0))
+        Dim strData() As String = strLines(1).Split(vbTab(0))
+        Assert.That({"OverDriveC_GBflg", "OverDriveC_Parflg", "OverDriveOther_GBflg", "OverDriveOther_Parflg"}.Select(Function(s) strData(Array.IndexOf(strHead, s))),
+                    [Is].EqualTo({"0", "0", "1", "0"}))
     End Sub
 
     ' A common value replaces the local one only where the local COMM_ switch is on; the share

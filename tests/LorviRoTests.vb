@@ -84,17 +84,22 @@ Public Class LorviRoTests
     End Sub
 
     <Test>
-    Public Sub L4_MonitoredServicesShownAndClearedList()
-        pWriteSetting(pPathBase, "listService.txt", "svcB", "svcA")
+    Public Sub L4_MachineServicesListedOneAddedOneRemoved()
+        pWriteSetting(pPathBase, "listService.txt", "svcA")
         Dim frm As lorviRo.frmSetting = OpenSetting()
-        Assert.That(pCtrl(Of ListBox)(frm, "lstServiceSelect").Items.Cast(Of String), [Is].EqualTo({"svcA", "svcB"}))
-        Assert.That(pCtrl(Of ListBox)(frm, "lstServiceAll").Items.Count, [Is].EqualTo(0))
+        Dim lstAll As ListBox = pCtrl(Of ListBox)(frm, "lstServiceAll")
+        Dim lstSelect As ListBox = pCtrl(Of ListBox)(frm, "lstServiceSelect")
+        Assert.That(lstAll.Items.Cast(Of String), [Is].EquivalentTo(pServices().Keys))
         pClick(frm, "cmdSettingService")
-        pClick(frm, "cmdDelAll")
+        lstAll.SelectedIndex = 0
+        pClick(frm, "cmdAdd1")
+        lstSelect.SelectedItem = "svcA"
+        pClick(frm, "cmdDel1")
+        Assert.That(lstSelect.Items.Cast(Of String), [Is].EqualTo({lstAll.Items(0)}))
         TypeRequired(frm)
         pClick(frm, "cmdUpdate")
         frm.Close()
-        Assert.That(SettingFile("listService.txt"), Does.Not.Contain("svc"))
+        Assert.That(pReadSetting(pPathBase, "listService.txt").Where(Function(s) s <> "" AndAlso Not s.StartsWith("#")), [Is].EqualTo({lstAll.Items(0)}))
     End Sub
 
     <Test>

@@ -108,6 +108,18 @@ Public Module basTestHelper
         Return lstRet
     End Function
 
+    ' This machine's init scripts as "service --status-all" shows them, and whether each is running.
+    Public Function pServices() As Dictionary(Of String, Boolean)
+        Dim dicRet As New Dictionary(Of String, Boolean)
+        Dim objInfo As New ProcessStartInfo("sh", "-c ""service --status-all 2>&1""") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using objProc As Process = Process.Start(objInfo)
+            For Each strLine As String In objProc.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+                dicRet(strLine.Substring(8).Trim) = strLine.Contains("[ + ]")
+            Next
+        End Using
+        Return dicRet
+    End Function
+
     Public ReadOnly Property pSmtpPort As String
         Get
             Return Environment.GetEnvironmentVariable("TEST_SMTP_PORT")

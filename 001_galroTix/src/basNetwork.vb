@@ -20,13 +20,14 @@ Public Module basNetwork
     Private mCounter As New Dictionary(Of String, minfCounter)
 
     ''' <summary>
-    ''' MB per second sent and received by each adapter since the previous call (0 on the first),
-    ''' and their share of the adapter's speed in percent.
+    ''' MB per second sent and received by each adapter that is up, the loopback aside, since the
+    ''' previous call (0 on the first), and their share of the adapter's speed in percent.
     ''' </summary>
     Public Function pGetNetDataVolume() As IList
         Dim lstRet As New List(Of pinfNetworkVolume)
         Dim datNow As Date = Now
         For Each objNic As NetworkInterface In NetworkInterface.GetAllNetworkInterfaces()
+            If objNic.OperationalStatus <> OperationalStatus.Up OrElse objNic.NetworkInterfaceType = NetworkInterfaceType.Loopback Then Continue For
             Dim infVolume As New pinfNetworkVolume
             Dim infNow As New minfCounter
             Dim objStat As IPv4InterfaceStatistics = objNic.GetIPv4Statistics()
