@@ -40,7 +40,7 @@ Public Class GalroTixTests
         Assert.That(lstRows.Count, [Is].EqualTo(1))
         Assert.That(lstRows(0), [Is].EqualTo({Environment.MachineName, "1", "1", "0"}))
         Assert.That(CInt(pScalar(pDbFile(mPath), "SELECT COUNT(*) FROM 監視データディスク")), [Is].GreaterThan(0))
-        Dim strLog As String = Path.Combine(mPath, "Log", Now.ToString("yyyyMM"), Now.ToString("yyyyMMdd") & "_logBase_" & Environment.MachineName & ".csv")
+        Dim strLog As String = DayLog("logBase")
         Assert.That(File.ReadAllLines(strLog, pSJIS).Length, [Is].EqualTo(2))
     End Sub
 
@@ -54,7 +54,7 @@ Public Class GalroTixTests
         pRunGalroTix(mPath)
         Assert.That(pQuery(pDbFile(mPath), "SELECT RTRIM(service_name), stat_flg, install_service_flg FROM 監視データサービス ORDER BY install_service_flg DESC"),
                     [Is].EqualTo({New Object() {strStopped.ToLower, "0", "1"}, New Object() {"nosuchservice", "0", "0"}}))
-        Dim strLog As String = Path.Combine(mPath, "Log", Now.ToString("yyyyMM"), Now.ToString("yyyyMMdd") & "_logService_" & Environment.MachineName & ".csv")
+        Dim strLog As String = DayLog("logService")
         ' The names are stored and logged with a trailing space.
         Assert.That(File.ReadAllText(strLog, pSJIS), Does.Contain(vbTab & strStopped.ToLower & " " & vbTab & "0" & vbTab & "1").And.Contain(vbTab & "nosuchservice " & vbTab & "0" & vbTab & "0"))
     End Sub
@@ -65,7 +65,7 @@ Public Class GalroTixTests
         pWriteSetting(mPath, "iniSettinglo.txt", pQUIET.Concat({"DISK_OTHER_LIMIT_GB:100000"}).ToArray())
         pRunGalroTix(mPath)
         Assert.That(pScalar(pDbFile(mPath), "SELECT MIN(ThresholdOverDriveGBflg) FROM 監視データディスク"), [Is].EqualTo("1"))
-        Dim strLines() As String = File.ReadAllLines(Path.Combine(mPath, "Log", Now.ToString("yyyyMM"), Now.ToString("yyyyMMdd") & "_logBase_" & Environment.MachineName & ".csv"), pSJIS)
+        Dim strLines() As String = File.ReadAllLines(DayLog("logBase"), pSJIS)
         Dim strHead() As String = strLines(0).Split(vbTab(0))
         Dim strData() As String = strLines(1).Split(vbTab(0))
         Assert.That({"OverDriveC_GBflg", "OverDriveC_Parflg", "OverDriveOther_GBflg", "OverDriveOther_Parflg"}.Select(Function(s) strData(Array.IndexOf(strHead, s))),
@@ -125,6 +125,11 @@ Public Class GalroTixTests
         Dim strLog As String = Path.Combine(mPath, "Log", Now.ToString("yyyyMMdd") & "_logError_" & Environment.MachineName & ".csv")
         Assert.That(File.ReadAllText(strLog, pSJIS), Does.Contain("GetSetting.指定ファイルが存在しない.").And.Contain("iniSettinglo.txt"))
     End Sub
+
+    ' The day's log file of one kind, in Log/yyyyMM.
+    Private Function DayLog(ByVal strKind As String) As String
+        Return Path.Combine(mPath, "Log", Now.ToString("yyyyMM"), Now.ToString("yyyyMMdd") & "_" & strKind & "_" & Environment.MachineName & ".csv")
+    End Function
 
     ' A row at each date in the three sample tables, and a log folder for each month.
     Private Sub SeedOldData(ByVal datRows() As Date, ByVal datFolders() As Date)
