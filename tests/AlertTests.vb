@@ -66,6 +66,22 @@ Public Class AlertTests
         Assert.That(pScalar(pDbFile(mPath), "SELECT COUNT(*) FROM 送信履歴"), [Is].EqualTo("1"))
     End Sub
 
+    ' Each drive's over-limit rows are counted apart: a drive with fewer than SEND_ERR_COUNT is
+    ' not reported after one with enough.
+    <Test>
+    Public Sub Rule_OverLimitRowsCountedPerDrive()
+        WriteAlertSetting(pSmtpPort, "SEND_ERR_COUNT:3")
+        For Each strDrive As String In {"A", "A", "A", "B", "B"}
+            pQuery(pDbFile(mPath), "INSERT INTO 監視データディスク (computer_name, search_date, drive_name, disk_free, ThresholdOverDriveGBnum, ThresholdOverDriveGBflg, ThresholdOverDriveParflg)" &
+                   " VALUES (?, ?, ?, 1, 40, 1, 0)", Environment.MachineName, pYMD(Now.AddMinutes(-1)), strDrive)
+        Next
+        pRunGalroTix(mPath)
+        Dim lstMail As List(Of String) = pMails(mToken)
+        Assert.That(lstMail.Count, [Is].EqualTo(1))
+        Dim strBody As String = Text.Encoding.UTF8.GetString(Convert.FromBase64String(lstMail(0).Substring(lstMail(0).IndexOf(vbLf & vbLf))))
+        Assert.That(strBody, Does.Contain("Drive( A )").And.Not.Contain("Drive( B )"))
+    End Sub
+
     <Test>
     Public Sub Rule_FewerOverSamplesThanSendErrCountSendNothing()
         WriteAlertSetting(pSmtpPort, "SEND_ERR_COUNT:2")

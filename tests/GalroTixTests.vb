@@ -72,6 +72,37 @@ Public Class GalroTixTests
                     [Is].EqualTo({"0", "0", "1", "0"}))
     End Sub
 
+    ' Traffic at or over LAN_SPEED_MAX_MB is the whole line, 100 %. galroTix runs in a network
+    ' namespace of its own, whose one adapter receives the test's datagrams while it measures.
+    <Test>
+    Public Sub Rule_TrafficAtTheLanMaximumIsAHundredPercent()
+        pWriteSetting(mPath, "iniSettinglo.txt", pQUIET.Concat({"NETWORK_RECEIVE_PAR:90", "LAN_SPEED_MAX_MB:1"}).ToArray())
+        Dim bolRun As Boolean = True
+        Dim objSend As New Threading.Thread(Sub()
+                                                Using objUdp As New Net.Sockets.UdpClient
+                                                    Dim bytData(59999) As Byte
+                                                    While bolRun
+                                                        objUdp.Send(bytData, bytData.Length, "10.231.0.2", 9)
+                                                        Threading.Thread.Sleep(5)
+                                                    End While
+                                                End Using
+                                            End Sub)
+        Using objNet As Process = Process.Start(New ProcessStartInfo("unshare", "-n -m sh -c ""mount -t sysfs sysfs /sys; echo; exec sleep 300""") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            objNet.StandardOutput.ReadLine()
+            Try
+                pShell("ip link add gtxA type veth peer name gtxB netns " & objNet.Id & " && ip addr add 10.231.0.1/24 dev gtxA && ip link set gtxA up" &
+                       " && nsenter -t " & objNet.Id & " -n sh -c 'ip addr add 10.231.0.2/24 dev gtxB && ip link set gtxB up'")
+                objSend.Start()
+                pRunGalroTix(mPath, objNet.Id)
+            Finally
+                bolRun = False
+                If objSend.IsAlive Then objSend.Join()
+                objNet.Kill()
+            End Try
+        End Using
+        Assert.That(pQuery(pDbFile(mPath), "SELECT network_received_par, ThresholdOverNWReceivedflg FROM 監視データ基本")(0), [Is].EqualTo({"100", "1"}))
+    End Sub
+
     ' A common value replaces the local one only where the local COMM_ switch is on; the share
     ' folders follow the mail switch; the kept months are held to 1..99 (0 gives 12).
     <Test>

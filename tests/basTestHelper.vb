@@ -25,8 +25,9 @@ Public Module basTestHelper
         Return strPath
     End Function
 
-    Public Function pRun(ByVal strPath As String, ByVal strExe As String, Optional ByVal strArgs As String = "") As String
-        Dim objInfo As New ProcessStartInfo("mono", strExe & " " & strArgs) With {
+    ' With intNetPid, the program runs in the network and mount namespaces of that process.
+    Public Function pRun(ByVal strPath As String, ByVal strExe As String, Optional ByVal strArgs As String = "", Optional ByVal intNetPid As Integer = 0) As String
+        Dim objInfo As New ProcessStartInfo(If(intNetPid = 0, "mono", "nsenter"), If(intNetPid = 0, "", "-t " & intNetPid & " -n -m --wd=" & strPath & " mono ") & strExe & " " & strArgs) With {
             .WorkingDirectory = strPath, .UseShellExecute = False, .RedirectStandardOutput = True,
             .StandardOutputEncoding = System.Text.Encoding.UTF8}
         Using objProc As Process = Process.Start(objInfo)
@@ -37,9 +38,17 @@ Public Module basTestHelper
         End Using
     End Function
 
-    Public Function pRunGalroTix(ByVal strPath As String) As String
-        Return pRun(strPath, "galroTix.exe")
+    Public Function pRunGalroTix(ByVal strPath As String, Optional ByVal intNetPid As Integer = 0) As String
+        Return pRun(strPath, "galroTix.exe", "", intNetPid)
     End Function
+
+    ' Runs a command line through sh, which must succeed.
+    Public Sub pShell(ByVal strCmd As String)
+        Using objProc As Process = Process.Start(New ProcessStartInfo("sh", "-c """ & strCmd & """") With {.UseShellExecute = False})
+            objProc.WaitForExit()
+            Assert.That(objProc.ExitCode, [Is].EqualTo(0), strCmd)
+        End Using
+    End Sub
 
     Public Sub pWriteSetting(ByVal strPath As String, ByVal strFile As String, ParamArray strLines() As String)
         Directory.CreateDirectory(Path.Combine(strPath, "Setting"))

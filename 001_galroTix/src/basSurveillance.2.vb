@@ -226,6 +226,7 @@ Partial Module basSurveillance
         Catch ex As Exception
             PutLog("GetSetting.でエラーがありました.", False, True, True)
             PutLog("GetSetting.MESSAGE : " & ex.Message.ToString, False, True, True)
+            If objFile IsNot Nothing Then objFile.Close()
         End Try
 
     End Function

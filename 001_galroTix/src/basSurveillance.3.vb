@@ -271,6 +271,7 @@ Partial Module basSurveillance
         Catch ex As Exception
             PutLog("GetSetting.でエラーがありました.", False, True, True)
             PutLog("GetSetting.MESSAGE : " & ex.Message.ToString, False, True, True)
+            If sR IsNot Nothing Then sR.Close()
         End Try
 
     End Function
@@ -390,6 +391,7 @@ Partial Module basSurveillance
         Catch ex As Exception
             PutLog("pGetSaveSettingMail.GET.でエラーがありました.", False, True, True)
             PutLog("pGetSaveSettingMail.GET.MESSAGE : " & ex.Message.ToString, False, True, True)
+            If sR IsNot Nothing Then sR.Close()
         End Try
 
     End Sub

@@ -204,7 +204,7 @@ Partial Module basSurveillance
                 ' Example name: yyyyMMdd_logError_<computer>.csv.
                 logNet = pAdd_PathFileNet(logPath, Now.ToString(mFORMAT_YMD_NUM) & "_logError_" & mComputerName & ".csv")
 
-                mLogSw = New System.IO.StreamWriter(logNet, False, System.Text.Encoding.GetEncoding("Shift-JIS"))
+                mLogSw = New System.IO.StreamWriter(logNet, True, System.Text.Encoding.GetEncoding("Shift-JIS"))
 
                 mLogSw.WriteLine("#----+----+----+----+----+----+----+----+----+----+")
                 mLogSw.WriteLine("# App      : " & pGetAppExeName())
@@ -330,16 +330,16 @@ Partial Module basSurveillance
                 infDataRecPC.sgnNWSendPar = infNetVolumeDetail.dblSendPercent
                 infDataRecPC.sgnNWReceivedPar = infNetVolumeDetail.dblReceivedPercent
             Else
-                ' A value at or above the configured maximum records 0.0 instead of a percentage.
+                ' A value at or above the configured maximum records 100.0, the full line.
                 If infNetVolumeDetail.dblSendMB >= infSetting.int15_LanSpeedMaxMB Then
-                    infDataRecPC.sgnNWSendPar = 0.0
+                    infDataRecPC.sgnNWSendPar = 100.0
                 Else
                     ' For example, 25 MB with a maximum of 100 gives 25.
                     infDataRecPC.sgnNWSendPar = infNetVolumeDetail.dblSendMB / infSetting.int15_LanSpeedMaxMB * 100.0
                 End If
 
                 If infNetVolumeDetail.dblReceivedMB >= infSetting.int15_LanSpeedMaxMB Then
-                    infDataRecPC.sgnNWReceivedPar = 0.0
+                    infDataRecPC.sgnNWReceivedPar = 100.0
                 Else
                     infDataRecPC.sgnNWReceivedPar = infNetVolumeDetail.dblReceivedMB / infSetting.int15_LanSpeedMaxMB * 100.0
                 End If
@@ -736,6 +736,7 @@ Partial Module basSurveillance
             ci_UpTime = New PerformanceCounter("System", "System Up Time")
             ci_UpTime.NextValue()
             uptime = TimeSpan.FromSeconds(ci_UpTime.NextValue().ToString)
+            ci_UpTime.Dispose()
             ' Seconds are dropped. For example, 1 day 2 hours 3 minutes gives 1563. A failure
             ' returns 0.
             lngReturn = uptime.Days * 24 * 60 + uptime.Hours * 60 + uptime.Minutes

@@ -272,11 +272,13 @@ Partial Module basSurveillance
 
             dr.Close()
 
-            ' intRecCount and the subject texts restart for each drive, so the row limit and the
-            ' newest-row text apply per drive.
+            ' intRecCount, the over-limit counts and the subject texts restart for each drive, so
+            ' the row limit, the counts and the newest-row text apply per drive.
             For i = 0 To intRecNoDisk
 
                 intRecCount = 0
+                intRecNoDiskGBCount = 0
+                intRecNoDiskParCount = 0
                 strSubjectDiskGB = ""
                 strSubjectDiskPar = ""
 

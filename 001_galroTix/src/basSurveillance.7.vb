@@ -780,6 +780,7 @@ Partial Module basSurveillance
             PutLog("SendMailSurveillance.でエラーがありました.", False, True, True)
             PutLog("SendMailSurveillance.MESSAGE : " & ex.Message.ToString, False, True, True)
         End Try
+        smc.Dispose()
         smc = Nothing
         Return retVal
     End Function

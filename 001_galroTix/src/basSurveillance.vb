@@ -170,13 +170,13 @@ Partial Module basSurveillance
                 AnalyzeAll(infSetting)
                 MDBChkThresholdOver(infSetting)
                 MDBDeleteData(infSetting)
-
-                'ＤＢ切断
-                basAccessDB.pOLEDBDisConnectDB(mMDBConn)
-                ' Compacting runs only after the OleDb connection is closed above, because Jet
-                ' cannot compact a database file that is still open.
-                MDBCompress() 'DB圧縮
             End If
+
+            'ＤＢ切断
+            basAccessDB.pOLEDBDisConnectDB(mMDBConn)
+            ' Compacting runs only after the OleDb connection is closed above, because Jet
+            ' cannot compact a database file that is still open.
+            MDBCompress() 'DB圧縮
         End If
 
         PutLog("終了", False, False, False)
@@ -283,8 +283,6 @@ Partial Module basSurveillance
         Dim infFileTo_OLD As pinfFile = New pinfFile
         Dim infFileTo_NEW As pinfFile = New pinfFile
         Try
-            '古い設定ファイルを削除
-            pFileDelete(strFileTo, "")
             pRetVal = pChk_File(strFileFrom)
             If pRetVal = eRetCode.failed Then
                 PutLog("CopySettingFile.でエラーがありました.", False, True, False)
@@ -295,6 +293,8 @@ Partial Module basSurveillance
 
             '2018-02-06
             infFileTo_OLD = pGetFileInfo(strFileTo, False, True)
+            '古い設定ファイルを削除
+            pFileDelete(strFileTo, "")
 
             ' The share file is copied to a .temp name first; a failed copy leaves nothing under
             ' the real name and the function returns.
@@ -358,7 +358,8 @@ Partial Module basSurveillance
             objDBADO.Close()
 
         Catch ex As Exception
-
+            PutLog("MDBChkTableField.でエラーがありました.", False, True, True)
+            PutLog("MDBChkTableField.MESSAGE : " & ex.Message.ToString, False, True, True)
         End Try
 
         objDBADO = Nothing
@@ -448,6 +449,7 @@ Partial Module basSurveillance
             Catch ex As Exception
                 strErr = "Add監視情報.でエラーがありました."
                 strErr = strErr & vbNewLine & " " & ex.Message
+                PutLog(strErr, False, True, True)
             End Try
         End If
 

@@ -6,6 +6,7 @@
 Namespace Global.System.Diagnostics
 
     Friend Class PerformanceCounter
+        Inherits System.ComponentModel.Component
 
         Public Property CategoryName As String = ""
         Public Property CounterName As String = ""
