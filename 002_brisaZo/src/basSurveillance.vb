@@ -136,11 +136,11 @@ Module basSurveillance
         End If
         Try
             If mbolOpenLogFile = False Then
-                Dim strPath As String = pAdd_PathFileNet(pGetAppPath, mPATH_LOG)
+                Dim strPath As String = pGetPathLog()
                 Dim strfolder As String = ""
 
                 Dim STR_FILE_NM As String = Now.ToString(mFORMAT_YMD_NUM) & "_logError_" & mComputerName & ".csv"
-                mLogSw = New StreamWriter(STR_FILE_NM, False, System.Text.Encoding.GetEncoding("Shift-JIS"))
+                mLogSw = New StreamWriter(pAdd_PathFileNet(strPath, STR_FILE_NM), True, System.Text.Encoding.GetEncoding("Shift-JIS"))
 
                 mLogSw.WriteLine("#----+----+----+----+----+----+----+----+----+----+")
                 mLogSw.WriteLine("# App      : " & pGetAppExeName)
@@ -506,7 +506,7 @@ Exit_Path:
         Catch ex As Exception
             Call PutLog("GetSetting.でエラーがありました.", False, True, True)
             Call PutLog("GetSetting.MESSAGE : " & ex.Message.ToString, False, True, True)
-
+            If objReaderS IsNot Nothing Then objReaderS.Close()
         End Try
 
     End Sub
@@ -598,7 +598,7 @@ Exit_Path:
         Catch ex As Exception
             Call PutLog("GetSetting.でエラーがありました.", False, True, True)
             Call PutLog("GetSetting.MESSAGE : " & ex.Message.ToString, False, True, True)
-
+            If objReaderS IsNot Nothing Then objReaderS.Close()
         End Try
 
     End Sub
@@ -680,7 +680,7 @@ Exit_Path:
         Catch ex As Exception
             Call PutLog("pGetSaveSettingMail.GET.でエラーがありました.", False, True, True)
             Call PutLog("pGetSaveSettingMail.GET.MESSAGE : " & ex.Message.ToString, False, True, True)
-
+            If objReaderS IsNot Nothing Then objReaderS.Close()
         End Try
 
 
@@ -2052,6 +2052,15 @@ Exit_Path:
 
                             .sgnNWSendMB = pIn2Number(datReader("network_send_mb"))
                             .sgnNWReveivedMB = pIn2Number(datReader("network_received_mb"))
+                            .int02ThresholdOverCPUflg = pIn2Number(datReader("ThresholdOverCPUflg"))
+                            .int03ThresholdOverMemoryflg = pIn2Number(datReader("ThresholdOverMemoryflg"))
+                            .int04ThresholdOverNWSendflg = pIn2Number(datReader("ThresholdOverNWSendflg"))
+                            .int05ThresholdOverNWReceivedflg = pIn2Number(datReader("ThresholdOverNWReceivedflg"))
+                            .int06ThresholdOverDiskIOflg = pIn2Number(datReader("ThresholdOverDiskIOflg"))
+                            .int10ThresholdOverDriveC_Parflg = pIn2Number(datReader("ThresholdOverDriveC_Parflg"))
+                            .int11ThresholdOverDriveOther_Parflg = pIn2Number(datReader("ThresholdOverDriveOther_Parflg"))
+                            .int12ThresholdOverDriveC_GBflg = pIn2Number(datReader("ThresholdOverDriveC_GBflg"))
+                            .int13ThresholdOverDriveOther_GBflg = pIn2Number(datReader("ThresholdOverDriveOther_GBflg"))
                         End With
                     End If
 
@@ -2092,6 +2101,8 @@ Exit_Path:
             For i = 0 To I_DRIVE
 
                 intCount = 0
+                __D0g = 0
+                __D0par = 0
                 strDriveOverRank1 = ""
                 strDriveOverParRank1 = ""
 
@@ -2696,10 +2707,10 @@ NO_SEND_MAIL:
             strSend = strSend & vbTab & infPC.int05ThresholdOverNWReceivedflg.ToString(mFORMAT_NUM0)
             strSend = strSend & vbTab & infPC.int06ThresholdOverDiskIOflg.ToString(mFORMAT_NUM0)
 
-            strSend = strSend & vbTab & infPC.int10ThresholdOverDriveC_Parflg.ToString(mFORMAT_NUM0)
-            strSend = strSend & vbTab & infPC.int11ThresholdOverDriveOther_Parflg.ToString(mFORMAT_NUM0)
             strSend = strSend & vbTab & infPC.int12ThresholdOverDriveC_GBflg.ToString(mFORMAT_NUM0)
+            strSend = strSend & vbTab & infPC.int10ThresholdOverDriveC_Parflg.ToString(mFORMAT_NUM0)
             strSend = strSend & vbTab & infPC.int13ThresholdOverDriveOther_GBflg.ToString(mFORMAT_NUM0)
+            strSend = strSend & vbTab & infPC.int11ThresholdOverDriveOther_Parflg.ToString(mFORMAT_NUM0)
 
             objStreamS.WriteLine(strSend)
 
@@ -3135,6 +3146,7 @@ NO_SEND_MAIL:
 
         End Try
 
+        mSmtpClient.Dispose()
         mSmtpClient = Nothing
 
         pSendMailSurveillance = rRet
