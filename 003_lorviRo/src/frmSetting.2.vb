@@ -292,7 +292,7 @@ Partial Public Class frmSetting
 
         mbolEvents = True
 
-        If lstServiceAll.Items.Count = 0 Then
+        If lstServiceSelect.Items.Count = 0 Then
         Else
             Try
                 strListBoxText = lstServiceSelect.Text
