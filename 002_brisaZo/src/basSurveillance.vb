@@ -298,8 +298,7 @@ ExitPath:
     Private Function CopySettingFile(infSetting As pinfSetting) As eRetCode
 
         ' Copies the common settings file from the share into the Setting folder. The local copy
-        ' is deleted first, so if the share file is missing, the next run finds no common file and
-        ' uses local values only.
+        ' is kept when the share file is missing, and deleted once the share file is found.
         Dim rRet As eRetCode = eRetCode.failed
 
         Dim STR_FILE_COMM As String = pAdd_PathFileNet(infSetting.str21_ShareFolderSetting, pFILE_SETTING_COMM)
@@ -310,9 +309,6 @@ ExitPath:
         Dim infAfterTo As pinfFile = New pinfFile
 
         Try
-            '一旦未更新にしておく
-            Call pFileDelete(STR_FILE, "")
-
             pRetVal = pChk_File(STR_FILE_COMM)
             If pRetVal = eRetCode.failed Then
                 Call PutLog("CopySettingFile.でエラーがありました.", False, True, False)
@@ -322,6 +318,8 @@ ExitPath:
             End If
 
             infBeforeTo = pGetFileInfo(STR_FILE, False, True)
+            '一旦未更新にしておく
+            Call pFileDelete(STR_FILE, "")
 
 
             ' Copies to a .temp name and then moves it into place, so a failed copy never leaves a
@@ -1592,6 +1590,7 @@ Exit_Path:
             pc.NextValue()
 
             ts = TimeSpan.FromSeconds(pc.NextValue().ToString)
+            pc.Dispose()
             ' Whole minutes since start, with seconds dropped: 3725 seconds give 62.
             lngRet = (ts.Days * 24 * 60) + (ts.Hours * 60) + ts.Minutes
 
