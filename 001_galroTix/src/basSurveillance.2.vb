@@ -15,7 +15,6 @@ Partial Module basSurveillance
 
         Dim strBuff As String
         Dim intPos As Integer = 0
-        Dim dblNumberVal As Double = 0
         Dim strKey As String
         Dim strSetVal As String = ""
         Dim dblSetVal As Double = 0

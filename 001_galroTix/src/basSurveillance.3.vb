@@ -31,7 +31,6 @@ Partial Module basSurveillance
 
         Dim stRead As String
         Dim iPos As Integer = 0
-        Dim dblTerm As Double = 0
         Dim strKey As String
         Dim strVal As String = ""
         Dim dblVal As Double = 0.0#
@@ -288,7 +287,6 @@ Partial Module basSurveillance
 
         Dim stRead As String
         Dim iPos As Integer = 0
-        Dim dblTerm As Double = 0
         Dim strKey As String
         Dim strVal As String = ""
         Dim dblVal As Double = 0.0#
@@ -410,7 +408,6 @@ Partial Module basSurveillance
 
 
         Dim strFilePathSetting As String = ""
-        Dim str As String = ""
         Dim sW As StreamWriter = Nothing
 
         ' False selects the local file and True the shared one. Only the local file gets the

@@ -13,7 +13,6 @@ Partial Module basSurveillance
         Dim sr As System.IO.StreamReader
         Dim sw As System.IO.StreamWriter
 
-        Dim strBuf As String
         Dim lngCount As Integer
         Dim intRet As Integer
         Dim i As Integer
@@ -22,7 +21,6 @@ Partial Module basSurveillance
         strFile = "listService.txt"
         strFileNet = pAdd_PathFileNet(strPath, strFile)
 
-        strBuf = ""
         strRead = ""
         lngCount = -1
         i = 0
@@ -103,10 +101,7 @@ Partial Module basSurveillance
         Dim sr As System.IO.StreamReader
         Dim sw As System.IO.StreamWriter
 
-        Dim strBuf As String
-        Dim lngCount As Integer
         Dim intRet As Integer
-        Dim i As Integer
 
         '案件
         strProcessNm = "pGetSaveDeleteYMD_" & strFileNm
@@ -115,10 +110,7 @@ Partial Module basSurveillance
         strPath = pGetPathSetting()
         strFileNet = pAdd_PathFileNet(strPath, strFileNm)
 
-        strBuf = ""
         strRead = ""
-        lngCount = -1
-        i = 0
         intRet = 0
 
         If bolGet Then
@@ -423,7 +415,6 @@ Partial Module basSurveillance
         Dim dblRet As Double
         Dim sgnCPUPFC As Double = 0
         Dim intPFCRec As Integer = 0
-        Dim strError As String = ""
         Dim sgnBuf As Double = 0
         Dim i As Integer = 0
 
@@ -440,7 +431,6 @@ Partial Module basSurveillance
                 mbolinfCpu = True
 
             Catch ex As Exception
-                strError = ex.Message
                 dblRet = 0
                 ' Exit Function returns the default 0, so a counter that cannot be created reports
                 ' 0 percent.

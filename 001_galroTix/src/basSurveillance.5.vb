@@ -15,7 +15,6 @@ Partial Module basSurveillance
         Dim strSQL As String = ""
         Dim dbCmd As New System.Data.OleDb.OleDbCommand
         Dim dbDatReader As System.Data.OleDb.OleDbDataReader = Nothing
-        Dim strDatValue As String = ""
         Dim blnNew As Boolean = False
 
         ' These defaults are what a new row is inserted with: start time is now, processing count
@@ -203,8 +202,6 @@ Partial Module basSurveillance
         MDBUpdateKanshiInfo = eRetCode.failed
         Dim strSQL As String = ""
         Dim dbCmd As New System.Data.OleDb.OleDbCommand
-        Dim dbDatReader As System.Data.OleDb.OleDbDataReader = Nothing
-        Dim strDatValue As String = ""
 
 
         Try
@@ -291,8 +288,6 @@ Partial Module basSurveillance
         MDBPutDataInfoPC = eRetCode.failed
         Dim strSQL As String = ""
         Dim dbCmd As New System.Data.OleDb.OleDbCommand
-        Dim dbDatReader As System.Data.OleDb.OleDbDataReader = Nothing
-        Dim strDatValue As String = ""
 
 
         Try
@@ -404,8 +399,6 @@ Partial Module basSurveillance
         MDBPutDataInfoDisk = eRetCode.failed
         Dim strSQL As String = ""
         Dim dbCmd As New System.Data.OleDb.OleDbCommand
-        Dim dbDatReader As System.Data.OleDb.OleDbDataReader = Nothing
-        Dim strDatValue As String = ""
         Dim int1 As Integer = 0
 
         Try
@@ -480,8 +473,6 @@ Partial Module basSurveillance
         MDBPutDataInfoService = eRetCode.failed
         Dim strSQL As String = ""
         Dim dbCmd As New System.Data.OleDb.OleDbCommand
-        Dim dbDatReader As System.Data.OleDb.OleDbDataReader = Nothing
-        Dim strDatValue As String = ""
         Dim int1 As Integer = 0
         Dim int9 As Integer = 0
 

@@ -16,7 +16,6 @@ Partial Module basSurveillance
     ''' </summary>
     Private Sub MDBChkThresholdOver(ByVal infSetting As pinfSetting)
 
-        Dim udtRetValue As eRetCode = eRetCode.failed
         Dim strSQL As String = ""
         Dim cmd As New OleDb.OleDbCommand
         Dim dr As OleDbDataReader = Nothing
@@ -66,7 +65,6 @@ Partial Module basSurveillance
         Dim strBodyDiskPar As String = ""
         Dim strBodyService As String = ""
 
-        Dim bolThresholfOverTargetDate As Boolean = False
         Dim infMail As New pinfMail
 
         Dim strTargetDataDB As String = pIn2String(infSetting.datSearch, False, mFORMAT_YMDHMS, False)

@@ -190,7 +190,6 @@ Partial Module basSurveillance
         MDBCompress = eRetCode.failed
         Dim nowYMD As Long = pIn2Number(pIn2String(Now, False, "yyyyMMDD", False))
         Dim secondYMD As Long = pIn2Number(pIn2String(Now, False, "yyyyMMDD", False))
-        Dim strPathExe As String = pGetPath2Exe()
         Dim strPath As String
         Dim strPathFileMDB As String
 
@@ -200,7 +199,6 @@ Partial Module basSurveillance
         'Check File
         Dim infFile As pinfFile
         infFile = pGetFileInfo(strPathFileMDB, False, True)
-        Dim dblGBSize As Double = 0.0
 
         '実行日時取得
         pGetSaveDeleteYMD(mFILE_GET, nowYMD, mFILE_YMD_COMPRESS_MDB)
@@ -323,7 +321,6 @@ Partial Module basSurveillance
         Dim sw As System.IO.StreamWriter = Nothing
 
         Dim strWK As String = ""
-        Dim logDate As DateTime = Now
         Dim bolDeleteLog As Boolean = False
 
         Dim lngNowYmd As Long = pIn2Number(pIn2String(Now, False, mFORMAT_YMD_NUM, False))
@@ -446,7 +443,6 @@ Partial Module basSurveillance
         Dim sw As System.IO.StreamWriter = Nothing
 
         Dim strWK As String = ""
-        Dim logDate As DateTime = Now
         Dim intNo As Integer = 0
         Dim bolDeleteLog As Boolean = False
 
@@ -535,11 +531,7 @@ Partial Module basSurveillance
         Dim sw As System.IO.StreamWriter = Nothing
 
         Dim strWK As String = ""
-        Dim logDate As DateTime = Now
         Dim intNo As Integer = 0
-        Dim bolDeleteLog As Boolean = False
-
-        Dim lngNowYmd As Long = pIn2Number(pIn2String(Now, False, mFORMAT_YMD_NUM, False))
 
         'データがなかったらReturn
         If IsNothing(infPC.infService) Then Exit Sub
@@ -735,7 +727,6 @@ Partial Module basSurveillance
     ''' </summary>
     Public Function pSendMailSurveillance(infMail As pinfMail, ByRef rMsg As String, Optional intTimeOut As Integer = 120000) As Integer
         Dim retVal As eRetCode = eRetCode.ok
-        Dim i As Integer = 0
         Dim smc As New SmtpClient
         Dim ComputerName As String
         Dim strBody As String

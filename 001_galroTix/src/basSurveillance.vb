@@ -334,14 +334,11 @@ Partial Module basSurveillance
         Dim enumRet As eRetCode = eRetCode.failed
 
         Dim strSQL As String = ""
-        Dim strFile As String = ""
         Dim strPathFile As String = ""
-        Dim intCount As Integer = 0
         Dim strPath As String = pGetPathSetting()
 
         Dim objDBADO As ADODB.Connection = New ADODB.Connection
         Dim objCat As ADOX.Catalog = New ADOX.Catalog
-        Dim objTBL As ADOX.Table = New ADOX.Table
 
         strPathFile = pAdd_PathFileNet(strPath, mFILE_MDB)
         ' ADOX needs an ADODB connection, so the same MDB is opened here through the Jet 4.0
@@ -373,14 +370,10 @@ Partial Module basSurveillance
 
         Dim enumRet As eRetCode = eRetCode.failed
 
-        Dim rst As Recordset = Nothing 'ADOレコードセットオブジェクト
         Dim tbl As Table = Nothing 'ADOXテーブルオブジェクト
-        Dim col As Column = Nothing '列オブジェクト
         Dim key As Key = Nothing 'キーオブジェクト
         Dim bolTableExist As Boolean = False
-        Dim bolTable_Add As Boolean = False
         Dim strErr As String = ""
-        Dim infColumns() As minfTableColumns = Nothing
 
         Try
             tbl = New ADOX.Table
@@ -388,7 +381,6 @@ Partial Module basSurveillance
             ' table does not exist.
             tbl = objCat.Tables("監視情報")
             bolTableExist = True
-            bolTable_Add = True
         Catch ex As Exception
             bolTableExist = False
         Finally
@@ -443,8 +435,6 @@ Partial Module basSurveillance
                 ' The table is written to the MDB file only when it is appended to the catalog; an
                 ' error before this leaves the file unchanged.
                 objCat.Tables.Append(tbl)
-
-                bolTable_Add = True
 
             Catch ex As Exception
                 strErr = "Add監視情報.でエラーがありました."
