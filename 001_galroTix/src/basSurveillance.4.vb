@@ -4,7 +4,7 @@ Partial Module basSurveillance
 
     'エラー発生可能性あり(ステータス確認の必要あり)
     Public Sub pGetSaveServiceList(bolGet As Boolean _
-                                   , ByRef strIRServiceName() As String _
+                                   , ByRef rServiceName() As String _
                                    )
         Dim strPath As String
         Dim strFile As String
@@ -28,8 +28,8 @@ Partial Module basSurveillance
 
         If bolGet Then
             '取得
-            ReDim strIRServiceName(0)
-            strIRServiceName(0) = ""
+            ReDim rServiceName(0)
+            rServiceName(0) = ""
 
             Try
                 sr = New System.IO.StreamReader(strFileNet, System.Text.Encoding.GetEncoding("Shift-JIS"))
@@ -50,8 +50,8 @@ Partial Module basSurveillance
                     ' lngCount starts at -1, so the first entry overwrites the empty placeholder
                     ' at index 0.
                     lngCount = lngCount + 1
-                    ReDim Preserve strIRServiceName(lngCount)
-                    strIRServiceName(lngCount) = strRead
+                    ReDim Preserve rServiceName(lngCount)
+                    rServiceName(lngCount) = strRead
                 Loop _
                     Until strRead Is Nothing
 
@@ -75,8 +75,8 @@ Partial Module basSurveillance
                 sw.WriteLine("#----+----+----+----+----+----+----+----+----+----+")
                 sw.WriteLine("")
 
-                For i = 0 To strIRServiceName.Length - 1
-                    sw.WriteLine(strIRServiceName(i))
+                For i = 0 To rServiceName.Length - 1
+                    sw.WriteLine(rServiceName(i))
                 Next
                 'StreamWriterを閉じる
                 sw.Close()
@@ -170,21 +170,21 @@ Partial Module basSurveillance
                        , bolErr As Boolean
                        )
 
-        Dim logNm As String
-        Dim logNet As String
-        Dim runtime As String
-        Dim mstrHead As String
+        Dim strLogLine As String
+        Dim strLogFile As String
+        Dim strDateTime As String
+        Dim strHead As String
 
-        runtime = Now.ToString(mFORMAT_YMDHMS)
-        mstrHead = ""
+        strDateTime = Now.ToString(mFORMAT_YMDHMS)
+        strHead = ""
 
         If bolHeaderSpace = True Then
-            mstrHead = mSPACE2
+            strHead = mSPACE2
         End If
 
-        logNm = runtime & " : " & mstrHead & strMsg
+        strLogLine = strDateTime & " : " & strHead & strMsg
 
-        Console.WriteLine(logNm)
+        Console.WriteLine(strLogLine)
 
         ' Every message goes to the console. Only error messages reach the file.
         If bolErr = False Then Exit Sub
@@ -192,11 +192,11 @@ Partial Module basSurveillance
         Try
             '新規にログファイル作成
             If mbolOpenLogFile = False Then
-                Dim logPath As String = pGetPathLog()
+                Dim strLogPath As String = pGetPathLog()
                 ' Example name: yyyyMMdd_logError_<computer>.csv.
-                logNet = pAdd_PathFileNet(logPath, Now.ToString(mFORMAT_YMD_NUM) & "_logError_" & mComputerName & ".csv")
+                strLogFile = pAdd_PathFileNet(strLogPath, Now.ToString(mFORMAT_YMD_NUM) & "_logError_" & mComputerName & ".csv")
 
-                mLogSw = New System.IO.StreamWriter(logNet, True, System.Text.Encoding.GetEncoding("Shift-JIS"))
+                mLogSw = New System.IO.StreamWriter(strLogFile, True, System.Text.Encoding.GetEncoding("Shift-JIS"))
 
                 mLogSw.WriteLine("#----+----+----+----+----+----+----+----+----+----+")
                 mLogSw.WriteLine("# App      : " & pGetAppExeName())
@@ -208,11 +208,11 @@ Partial Module basSurveillance
                 mbolOpenLogFile = True
             End If
 
-            mLogSw.WriteLine(logNm)
+            mLogSw.WriteLine(strLogLine)
 
         Catch ex As Exception
-            Console.WriteLine(runtime & " : " & "ログファイル出力に失敗しました.")
-            Console.WriteLine(runtime & " : " & ex.Message)
+            Console.WriteLine(strDateTime & " : " & "ログファイル出力に失敗しました.")
+            Console.WriteLine(strDateTime & " : " & ex.Message)
         End Try
 
     End Sub
@@ -466,7 +466,7 @@ Partial Module basSurveillance
 
     Private Function GetPerformance2DiskIdlePar() As Double
         Dim dblRet As Double
-        Dim sgnCPUPFC As Double = 0
+        Dim sgnDiskPFC As Double = 0
         Dim sgnRet As Double = 0
         Dim i As Integer = 0
         Dim intPFCRec As Integer = 0
@@ -492,19 +492,19 @@ Partial Module basSurveillance
                 For i = 0 To 9
                     Call pSleepDoEvents(10)
                     sgnRet = minfDisk.NextValue()
-                    sgnCPUPFC += sgnRet
+                    sgnDiskPFC += sgnRet
                     intPFCRec += 1
                 Next i
             Catch ex As Exception
 
             End Try
-            sgnCPUPFC = sgnCPUPFC / intPFCRec
+            sgnDiskPFC = sgnDiskPFC / intPFCRec
         End If
 
-        If sgnCPUPFC > 100 Then sgnCPUPFC = 100
+        If sgnDiskPFC > 100 Then sgnDiskPFC = 100
 
         ' Average idle 90 across all logical disks gives 10.
-        dblRet = 100 - sgnCPUPFC
+        dblRet = 100 - sgnDiskPFC
 
         Return dblRet
     End Function
@@ -520,10 +520,10 @@ Partial Module basSurveillance
         Dim strDrive As String = ""
         Dim drvInfoObj As System.IO.DriveInfo
 
-        Dim lngMaxGB As Long = 0
-        Dim lngFreehGB As Long = 0
-        Dim int02Num As Integer = 0
-        Dim int02LimitGB As Integer = 0
+        Dim lngMaxByte As Long = 0
+        Dim lngFreeByte As Long = 0
+        Dim intLimitPar As Integer = 0
+        Dim intLimitGB As Integer = 0
         Dim bolStatError As Boolean = False
         Dim idx As Integer = -1
 
@@ -549,18 +549,18 @@ Partial Module basSurveillance
                     Case System.IO.DriveType.CDRom
                     Case System.IO.DriveType.Fixed
                         If strDrive = "C" Then
-                            lngMaxGB = drvInfoObj.TotalSize
-                            lngFreehGB = drvInfoObj.AvailableFreeSpace
-                            int02Num = infSetting.int10_DiskCPar
-                            int02LimitGB = infSetting.int12_DiskC_LIMIT_GB
+                            lngMaxByte = drvInfoObj.TotalSize
+                            lngFreeByte = drvInfoObj.AvailableFreeSpace
+                            intLimitPar = infSetting.int10_DiskCPar
+                            intLimitGB = infSetting.int12_DiskC_LIMIT_GB
                             bolStatError = True
                         Else
                             '/// aaaa:\ のようなドライブは取得エラーのため、try-catch,continue
                             Try
-                                lngMaxGB = drvInfoObj.TotalSize
-                                lngFreehGB = drvInfoObj.AvailableFreeSpace
-                                int02Num = infSetting.int11_DiskOtherPar
-                                int02LimitGB = infSetting.int13_DiskOther_LIMIT_GB
+                                lngMaxByte = drvInfoObj.TotalSize
+                                lngFreeByte = drvInfoObj.AvailableFreeSpace
+                                intLimitPar = infSetting.int11_DiskOtherPar
+                                intLimitGB = infSetting.int13_DiskOther_LIMIT_GB
                                 bolStatError = True
                             Catch ex As Exception
                             End Try
@@ -581,12 +581,12 @@ Partial Module basSurveillance
                         rInf(idx).strComputerName = mComputerName
                         rInf(idx).datSearch = datSearch
                         rInf(idx).strDriveNm = strDrive
-                        rInf(idx).sgnDriveMaxGB = lngMaxGB / (1024 * 1024 * 1024)
-                        rInf(idx).sgnDriveFreeGB = lngFreehGB / (1024 * 1024 * 1024)
+                        rInf(idx).sgnDriveMaxGB = lngMaxByte / (1024 * 1024 * 1024)
+                        rInf(idx).sgnDriveFreeGB = lngFreeByte / (1024 * 1024 * 1024)
                         ' Used percentage. For example, 50 GB free of 200 GB gives 75.
-                        rInf(idx).sgnDrivePar = 100 - (lngFreehGB / lngMaxGB) * 100
-                        rInf(idx).intThresholdOverDriveGBNum = int02LimitGB
-                        rInf(idx).intThresholdOverDriveParNum = int02Num
+                        rInf(idx).sgnDrivePar = 100 - (lngFreeByte / lngMaxByte) * 100
+                        rInf(idx).intThresholdOverDriveGBNum = intLimitGB
+                        rInf(idx).intThresholdOverDriveParNum = intLimitPar
 
                         ' The GB limit is a minimum free space: the flag is set when free space is
                         ' below it. The percentage limit is a maximum used share.
@@ -681,11 +681,11 @@ Partial Module basSurveillance
                     ' Any status other than Running, including paused or pending states, counts as
                     ' stopped.
                     If controller.Status = ServiceProcess.ServiceControllerStatus.Running Then
-                        .intStatflg = pINT_RUNNING
+                        .intStatflg = mINT_RUNNING
                     Else
-                        .intStatflg = pINT_STOP
+                        .intStatflg = mINT_STOP
                     End If
-                    .intInstallflg = pINT_OK_SERVICE
+                    .intInstallflg = mINT_OK_SERVICE
                 End With
 
             Next
@@ -700,8 +700,8 @@ Partial Module basSurveillance
                     .strComputerName = infSetting.strComputerName
                     .datSearch = infSetting.datSearch
                     .strServiceName = strList_Service(i)
-                    .intStatflg = pINT_STOP
-                    .intInstallflg = pINT_NO_SERVICE
+                    .intStatflg = mINT_STOP
+                    .intInstallflg = mINT_NO_SERVICE
                 End With
 
             Next

@@ -23,24 +23,24 @@ Partial Module basSurveillance
         rInfK.datStartKanshi = Now()
         rInfK.dblCount = 0
 
-        rInfK._normalDates.d02_CPUDate = mdatDefault
-        rInfK._normalDates.d03_MemoryDate = mdatDefault
-        rInfK._normalDates.d04_Network_SendDate = mdatDefault
-        rInfK._normalDates.d05_Network_ReceivedDate = mdatDefault
-        rInfK._normalDates.d06_Disk_IODate = mdatDefault
-        rInfK._normalDates.d10_DiskDate = mdatDefault
-        rInfK._normalDates.d99_ServiceDate = mdatDefault
+        rInfK.infSendDate.d02_CPUDate = mdatDefault
+        rInfK.infSendDate.d03_MemoryDate = mdatDefault
+        rInfK.infSendDate.d04_Network_SendDate = mdatDefault
+        rInfK.infSendDate.d05_Network_ReceivedDate = mdatDefault
+        rInfK.infSendDate.d06_Disk_IODate = mdatDefault
+        rInfK.infSendDate.d10_DiskDate = mdatDefault
+        rInfK.infSendDate.d99_ServiceDate = mdatDefault
 
-        rInfK._normalDates.d02_CPUflg = False
-        rInfK._normalDates.d03_Memoryflg = False
-        rInfK._normalDates.d04_Network_Sendflg = False
-        rInfK._normalDates.d05_Network_Receivedflg = False
-        rInfK._normalDates.d06_Disk_IOflg = False
-        rInfK._normalDates.d10_Diskflg = False
-        rInfK._normalDates.d99_Serviceflg = False
+        rInfK.infSendDate.d02_CPUflg = False
+        rInfK.infSendDate.d03_Memoryflg = False
+        rInfK.infSendDate.d04_Network_Sendflg = False
+        rInfK.infSendDate.d05_Network_Receivedflg = False
+        rInfK.infSendDate.d06_Disk_IOflg = False
+        rInfK.infSendDate.d10_Diskflg = False
+        rInfK.infSendDate.d99_Serviceflg = False
 
-        ' The peak dates start from the same defaults and flags as the normal dates.
-        rInfK._peakDates = rInfK._normalDates
+        ' The previous send dates start from the same defaults and flags as the last send dates.
+        rInfK.infSendDateBefore = rInfK.infSendDate
 
         rInfK.i02_CPUAvg = 0
         rInfK.i03_MemoryAvg = 0
@@ -76,21 +76,21 @@ Partial Module basSurveillance
                 rInfK.datStartKanshi = pIn2String(dbDatReader("監視開始日時"), False, mFORMAT_YMDHMS, False)
                 rInfK.dblCount = pIn2Number(dbDatReader("処理回数"))
 
-                rInfK._normalDates.d02_CPUDate = pIn2String(dbDatReader("CPU送信日時"), False, mFORMAT_YMDHMS, False)
-                rInfK._normalDates.d03_MemoryDate = pIn2String(dbDatReader("MEMORY送信日時"), False, mFORMAT_YMDHMS, False)
-                rInfK._normalDates.d04_Network_SendDate = pIn2String(dbDatReader("NWSEND送信日時"), False, mFORMAT_YMDHMS, False)
-                rInfK._normalDates.d05_Network_ReceivedDate = pIn2String(dbDatReader("NWRECEIVED送信日時"), False, mFORMAT_YMDHMS, False)
-                rInfK._normalDates.d06_Disk_IODate = pIn2String(dbDatReader("DISKIO送信日時"), False, mFORMAT_YMDHMS, False)
-                rInfK._normalDates.d10_DiskDate = pIn2String(dbDatReader("DISK送信日時"), False, mFORMAT_YMDHMS, False)
-                rInfK._normalDates.d99_ServiceDate = pIn2String(dbDatReader("SERVICE送信日時"), False, mFORMAT_YMDHMS, False)
+                rInfK.infSendDate.d02_CPUDate = pIn2String(dbDatReader("CPU送信日時"), False, mFORMAT_YMDHMS, False)
+                rInfK.infSendDate.d03_MemoryDate = pIn2String(dbDatReader("MEMORY送信日時"), False, mFORMAT_YMDHMS, False)
+                rInfK.infSendDate.d04_Network_SendDate = pIn2String(dbDatReader("NWSEND送信日時"), False, mFORMAT_YMDHMS, False)
+                rInfK.infSendDate.d05_Network_ReceivedDate = pIn2String(dbDatReader("NWRECEIVED送信日時"), False, mFORMAT_YMDHMS, False)
+                rInfK.infSendDate.d06_Disk_IODate = pIn2String(dbDatReader("DISKIO送信日時"), False, mFORMAT_YMDHMS, False)
+                rInfK.infSendDate.d10_DiskDate = pIn2String(dbDatReader("DISK送信日時"), False, mFORMAT_YMDHMS, False)
+                rInfK.infSendDate.d99_ServiceDate = pIn2String(dbDatReader("SERVICE送信日時"), False, mFORMAT_YMDHMS, False)
 
-                rInfK._peakDates.d02_CPUDate = pIn2String(dbDatReader("CPU送信前回"), False, mFORMAT_YMDHMS, False)
-                rInfK._peakDates.d03_MemoryDate = pIn2String(dbDatReader("MEMORY送信前回"), False, mFORMAT_YMDHMS, False)
-                rInfK._peakDates.d04_Network_SendDate = pIn2String(dbDatReader("NWSEND送信前回"), False, mFORMAT_YMDHMS, False)
-                rInfK._peakDates.d05_Network_ReceivedDate = pIn2String(dbDatReader("NWRECEIVED送信前回"), False, mFORMAT_YMDHMS, False)
-                rInfK._peakDates.d06_Disk_IODate = pIn2String(dbDatReader("DISKIO送信前回"), False, mFORMAT_YMDHMS, False)
-                rInfK._peakDates.d10_DiskDate = pIn2String(dbDatReader("DISK送信前回"), False, mFORMAT_YMDHMS, False)
-                rInfK._peakDates.d99_ServiceDate = pIn2String(dbDatReader("SERVICE送信前回"), False, mFORMAT_YMDHMS, False)
+                rInfK.infSendDateBefore.d02_CPUDate = pIn2String(dbDatReader("CPU送信前回"), False, mFORMAT_YMDHMS, False)
+                rInfK.infSendDateBefore.d03_MemoryDate = pIn2String(dbDatReader("MEMORY送信前回"), False, mFORMAT_YMDHMS, False)
+                rInfK.infSendDateBefore.d04_Network_SendDate = pIn2String(dbDatReader("NWSEND送信前回"), False, mFORMAT_YMDHMS, False)
+                rInfK.infSendDateBefore.d05_Network_ReceivedDate = pIn2String(dbDatReader("NWRECEIVED送信前回"), False, mFORMAT_YMDHMS, False)
+                rInfK.infSendDateBefore.d06_Disk_IODate = pIn2String(dbDatReader("DISKIO送信前回"), False, mFORMAT_YMDHMS, False)
+                rInfK.infSendDateBefore.d10_DiskDate = pIn2String(dbDatReader("DISK送信前回"), False, mFORMAT_YMDHMS, False)
+                rInfK.infSendDateBefore.d99_ServiceDate = pIn2String(dbDatReader("SERVICE送信前回"), False, mFORMAT_YMDHMS, False)
 
                 rInfK.i02_CPUAvg = pIn2Number(dbDatReader("CPU通知平均"))
                 rInfK.i03_MemoryAvg = pIn2Number(dbDatReader("MEMORY通知平均"))
@@ -144,21 +144,21 @@ Partial Module basSurveillance
                 strSQL = strSQL & " ,'" & Format(rInfK.datStartKanshi, mFORMAT_YMDHMS) & "'"
                 strSQL = strSQL & " , " & rInfK.dblCount.ToString()
 
-                strSQL = strSQL & " ,'" & Format(rInfK._normalDates.d02_CPUDate, mFORMAT_YMDHMS) & "'"
-                strSQL = strSQL & " ,'" & Format(rInfK._normalDates.d03_MemoryDate, mFORMAT_YMDHMS) & "'"
-                strSQL = strSQL & " ,'" & Format(rInfK._normalDates.d04_Network_SendDate, mFORMAT_YMDHMS) & "'"
-                strSQL = strSQL & " ,'" & Format(rInfK._normalDates.d05_Network_ReceivedDate, mFORMAT_YMDHMS) & "'"
-                strSQL = strSQL & " ,'" & Format(rInfK._normalDates.d06_Disk_IODate, mFORMAT_YMDHMS) & "'"
-                strSQL = strSQL & " ,'" & Format(rInfK._normalDates.d10_DiskDate, mFORMAT_YMDHMS) & "'"
-                strSQL = strSQL & " ,'" & Format(rInfK._normalDates.d99_ServiceDate, mFORMAT_YMDHMS) & "'"
+                strSQL = strSQL & " ,'" & Format(rInfK.infSendDate.d02_CPUDate, mFORMAT_YMDHMS) & "'"
+                strSQL = strSQL & " ,'" & Format(rInfK.infSendDate.d03_MemoryDate, mFORMAT_YMDHMS) & "'"
+                strSQL = strSQL & " ,'" & Format(rInfK.infSendDate.d04_Network_SendDate, mFORMAT_YMDHMS) & "'"
+                strSQL = strSQL & " ,'" & Format(rInfK.infSendDate.d05_Network_ReceivedDate, mFORMAT_YMDHMS) & "'"
+                strSQL = strSQL & " ,'" & Format(rInfK.infSendDate.d06_Disk_IODate, mFORMAT_YMDHMS) & "'"
+                strSQL = strSQL & " ,'" & Format(rInfK.infSendDate.d10_DiskDate, mFORMAT_YMDHMS) & "'"
+                strSQL = strSQL & " ,'" & Format(rInfK.infSendDate.d99_ServiceDate, mFORMAT_YMDHMS) & "'"
 
-                strSQL = strSQL & " ,'" & Format(rInfK._peakDates.d02_CPUDate, mFORMAT_YMDHMS) & "'"
-                strSQL = strSQL & " ,'" & Format(rInfK._peakDates.d03_MemoryDate, mFORMAT_YMDHMS) & "'"
-                strSQL = strSQL & " ,'" & Format(rInfK._peakDates.d04_Network_SendDate, mFORMAT_YMDHMS) & "'"
-                strSQL = strSQL & " ,'" & Format(rInfK._peakDates.d05_Network_ReceivedDate, mFORMAT_YMDHMS) & "'"
-                strSQL = strSQL & " ,'" & Format(rInfK._peakDates.d06_Disk_IODate, mFORMAT_YMDHMS) & "'"
-                strSQL = strSQL & " ,'" & Format(rInfK._peakDates.d10_DiskDate, mFORMAT_YMDHMS) & "'"
-                strSQL = strSQL & " ,'" & Format(rInfK._peakDates.d99_ServiceDate, mFORMAT_YMDHMS) & "'"
+                strSQL = strSQL & " ,'" & Format(rInfK.infSendDateBefore.d02_CPUDate, mFORMAT_YMDHMS) & "'"
+                strSQL = strSQL & " ,'" & Format(rInfK.infSendDateBefore.d03_MemoryDate, mFORMAT_YMDHMS) & "'"
+                strSQL = strSQL & " ,'" & Format(rInfK.infSendDateBefore.d04_Network_SendDate, mFORMAT_YMDHMS) & "'"
+                strSQL = strSQL & " ,'" & Format(rInfK.infSendDateBefore.d05_Network_ReceivedDate, mFORMAT_YMDHMS) & "'"
+                strSQL = strSQL & " ,'" & Format(rInfK.infSendDateBefore.d06_Disk_IODate, mFORMAT_YMDHMS) & "'"
+                strSQL = strSQL & " ,'" & Format(rInfK.infSendDateBefore.d10_DiskDate, mFORMAT_YMDHMS) & "'"
+                strSQL = strSQL & " ,'" & Format(rInfK.infSendDateBefore.d99_ServiceDate, mFORMAT_YMDHMS) & "'"
 
                 strSQL = strSQL & " , " & rInfK.i02_CPUAvg.ToString()
                 strSQL = strSQL & " , " & rInfK.i03_MemoryAvg.ToString()
@@ -217,40 +217,40 @@ Partial Module basSurveillance
             ' The stored date moves into the previous-date column and datlatest becomes the new
             ' date. Example: CPU送信日時 was 10:00 and the flag is set at 10:30, so CPU送信日時 becomes
             ' 10:30 and CPU送信前回 becomes 10:00.
-            If infK._normalDates.d02_CPUflg = True Then
+            If infK.infSendDate.d02_CPUflg = True Then
                 strSQL = strSQL & " ,CPU送信日時 = '" & infK.datlatest.ToString(mFORMAT_YMDHMS) & "' "
-                strSQL = strSQL & " ,CPU送信前回 = '" & infK._normalDates.d02_CPUDate.ToString(mFORMAT_YMDHMS) & "' "
+                strSQL = strSQL & " ,CPU送信前回 = '" & infK.infSendDate.d02_CPUDate.ToString(mFORMAT_YMDHMS) & "' "
                 strSQL = strSQL & " ,CPU通知平均 =  " & infK.i02_CPUAvg.ToString()
             End If
-            If infK._normalDates.d03_Memoryflg = True Then
+            If infK.infSendDate.d03_Memoryflg = True Then
                 strSQL = strSQL & " ,MEMORY送信日時 = '" & infK.datlatest.ToString(mFORMAT_YMDHMS) & "' "
-                strSQL = strSQL & " ,MEMORY送信前回 = '" & infK._normalDates.d03_MemoryDate.ToString(mFORMAT_YMDHMS) & "' "
+                strSQL = strSQL & " ,MEMORY送信前回 = '" & infK.infSendDate.d03_MemoryDate.ToString(mFORMAT_YMDHMS) & "' "
                 strSQL = strSQL & " ,MEMORY通知平均 =  " & infK.i03_MemoryAvg.ToString()
             End If
-            If infK._normalDates.d04_Network_Sendflg = True Then
+            If infK.infSendDate.d04_Network_Sendflg = True Then
                 strSQL = strSQL & " ,NWSEND送信日時 = '" & infK.datlatest.ToString(mFORMAT_YMDHMS) & "' "
-                strSQL = strSQL & " ,NWSEND送信前回 = '" & infK._normalDates.d04_Network_SendDate.ToString(mFORMAT_YMDHMS) & "' "
+                strSQL = strSQL & " ,NWSEND送信前回 = '" & infK.infSendDate.d04_Network_SendDate.ToString(mFORMAT_YMDHMS) & "' "
                 strSQL = strSQL & " ,NWSEND通知平均 =  " & infK.i04_Network_SendAvg.ToString()
             End If
-            If infK._normalDates.d05_Network_Receivedflg = True Then
+            If infK.infSendDate.d05_Network_Receivedflg = True Then
                 strSQL = strSQL & " ,NWRECEIVED送信日時 = '" & infK.datlatest.ToString(mFORMAT_YMDHMS) & "' "
-                strSQL = strSQL & " ,NWRECEIVED送信前回 = '" & infK._normalDates.d05_Network_ReceivedDate.ToString(mFORMAT_YMDHMS) & "' "
+                strSQL = strSQL & " ,NWRECEIVED送信前回 = '" & infK.infSendDate.d05_Network_ReceivedDate.ToString(mFORMAT_YMDHMS) & "' "
                 strSQL = strSQL & " ,NWRECEIVED通知平均 =  " & infK.i05_Network_ReceivedAvg.ToString()
             End If
-            If infK._normalDates.d06_Disk_IOflg = True Then
+            If infK.infSendDate.d06_Disk_IOflg = True Then
                 strSQL = strSQL & " ,DISKIO送信日時 = '" & infK.datlatest.ToString(mFORMAT_YMDHMS) & "' "
-                strSQL = strSQL & " ,DISKIO送信前回 = '" & infK._normalDates.d06_Disk_IODate.ToString(mFORMAT_YMDHMS) & "' "
+                strSQL = strSQL & " ,DISKIO送信前回 = '" & infK.infSendDate.d06_Disk_IODate.ToString(mFORMAT_YMDHMS) & "' "
                 strSQL = strSQL & " ,DISKIO通知平均 =  " & infK.i06_Disk_IOAvg.ToString()
 
             End If
-            If infK._normalDates.d10_Diskflg = True Then
+            If infK.infSendDate.d10_Diskflg = True Then
                 strSQL = strSQL & " ,DISK送信日時 = '" & infK.datlatest.ToString(mFORMAT_YMDHMS) & "' "
-                strSQL = strSQL & " ,DISK送信前回 = '" & infK._normalDates.d10_DiskDate.ToString(mFORMAT_YMDHMS) & "' "
+                strSQL = strSQL & " ,DISK送信前回 = '" & infK.infSendDate.d10_DiskDate.ToString(mFORMAT_YMDHMS) & "' "
                 strSQL = strSQL & " ,DISK通知平均 =  " & infK.i10_DiskAvg.ToString()
             End If
-            If infK._normalDates.d99_Serviceflg = True Then
+            If infK.infSendDate.d99_Serviceflg = True Then
                 strSQL = strSQL & " ,SERVICE送信日時 = '" & infK.datlatest.ToString(mFORMAT_YMDHMS) & "' "
-                strSQL = strSQL & " ,SERVICE送信前回 = '" & infK._normalDates.d99_ServiceDate.ToString(mFORMAT_YMDHMS) & "' "
+                strSQL = strSQL & " ,SERVICE送信前回 = '" & infK.infSendDate.d99_ServiceDate.ToString(mFORMAT_YMDHMS) & "' "
                 strSQL = strSQL & " ,SERVICE通知平均 =  " & infK.i99_ServiceAvg.ToString()
             End If
 
@@ -399,14 +399,14 @@ Partial Module basSurveillance
         MDBPutDataInfoDisk = eRetCode.failed
         Dim strSQL As String = ""
         Dim dbCmd As New System.Data.OleDb.OleDbCommand
-        Dim int1 As Integer = 0
+        Dim i As Integer = 0
 
         Try
             dbCmd.Connection = mMDBConn
 
             ' Each row is a separate insert with no transaction. If one insert fails, the rows
             ' before it stay in the table, the rest are skipped, and the result is failed.
-            For int1 = 0 To infDisk.Length - 1
+            For i = 0 To infDisk.Length - 1
                 strSQL = " InSert Into 監視データディスク ( "
 
                 strSQL = strSQL & "  computer_name"
@@ -425,18 +425,18 @@ Partial Module basSurveillance
                 strSQL = strSQL & " ) Values ("
 
                 strSQL = strSQL & "  ?"
-                strSQL = strSQL & " ,'" & Format(infDisk(int1).datSearch, mFORMAT_YMDHMS) & "'"
+                strSQL = strSQL & " ,'" & Format(infDisk(i).datSearch, mFORMAT_YMDHMS) & "'"
                 ' This is the second placeholder. The parameters below must be added in the same
                 ' order: computer name first, then drive name.
                 strSQL = strSQL & " ,?"
-                strSQL = strSQL & " , " & infDisk(int1).sgnDriveMaxGB.ToString()
-                strSQL = strSQL & " , " & infDisk(int1).sgnDriveFreeGB.ToString()
-                strSQL = strSQL & " , " & infDisk(int1).sgnDrivePar.ToString()
+                strSQL = strSQL & " , " & infDisk(i).sgnDriveMaxGB.ToString()
+                strSQL = strSQL & " , " & infDisk(i).sgnDriveFreeGB.ToString()
+                strSQL = strSQL & " , " & infDisk(i).sgnDrivePar.ToString()
 
-                strSQL = strSQL & " , " & infDisk(int1).intThresholdOverDriveGBNum.ToString()
-                strSQL = strSQL & " , " & infDisk(int1).intThresholdOverDriveParNum.ToString()
-                strSQL = strSQL & " , " & infDisk(int1).intThresholdOverDriveGBflg.ToString()
-                strSQL = strSQL & " , " & infDisk(int1).intThresholdOverDriveParflg.ToString()
+                strSQL = strSQL & " , " & infDisk(i).intThresholdOverDriveGBNum.ToString()
+                strSQL = strSQL & " , " & infDisk(i).intThresholdOverDriveParNum.ToString()
+                strSQL = strSQL & " , " & infDisk(i).intThresholdOverDriveGBflg.ToString()
+                strSQL = strSQL & " , " & infDisk(i).intThresholdOverDriveParflg.ToString()
 
                 strSQL = strSQL & " ) "
 
@@ -445,12 +445,12 @@ Partial Module basSurveillance
                 ' Parameters from the previous row must be cleared, or this row's values would
                 ' follow them and the placeholders would take the old ones.
                 dbCmd.Parameters.Clear()
-                dbCmd.Parameters.AddWithValue("@computer_name", If(infDisk(int1).strComputerName, ""))
+                dbCmd.Parameters.AddWithValue("@computer_name", If(infDisk(i).strComputerName, ""))
                 ' A space is always appended. A Nothing drive name concatenates as empty, so it is
                 ' stored as a single space.
-                dbCmd.Parameters.AddWithValue("@drive_name", infDisk(int1).strDriveNm & " ")
+                dbCmd.Parameters.AddWithValue("@drive_name", infDisk(i).strDriveNm & " ")
                 dbCmd.ExecuteNonQuery()
-            Next int1
+            Next i
 
             MDBPutDataInfoDisk = eRetCode.ok
 
@@ -473,24 +473,24 @@ Partial Module basSurveillance
         MDBPutDataInfoService = eRetCode.failed
         Dim strSQL As String = ""
         Dim dbCmd As New System.Data.OleDb.OleDbCommand
-        Dim int1 As Integer = 0
-        Dim int9 As Integer = 0
+        Dim i As Integer = 0
+        Dim intCount As Integer = 0
 
         If IsNothing(infService) = True Then
-            int9 = 0
+            intCount = 0
         Else
-            int9 = pIn2Number(infService.Length)
+            intCount = pIn2Number(infService.Length)
         End If
         ' Exits before the Try, so a Nothing or empty array returns failed and nothing is logged.
         ' The disk insert instead returns ok for an empty array.
-        If int9 = 0 Then
+        If intCount = 0 Then
             Exit Function
         End If
 
         Try
             dbCmd.Connection = mMDBConn
 
-            For int1 = 0 To int9 - 1
+            For i = 0 To intCount - 1
                 strSQL = " InSert Into 監視データサービス ( "
 
                 strSQL = strSQL & "  computer_name"
@@ -501,23 +501,23 @@ Partial Module basSurveillance
                 strSQL = strSQL & " ) Values ("
 
                 strSQL = strSQL & "  ?"
-                strSQL = strSQL & " ,'" & Format(infService(int1).datSearch, mFORMAT_YMDHMS) & "'"
+                strSQL = strSQL & " ,'" & Format(infService(i).datSearch, mFORMAT_YMDHMS) & "'"
                 ' The second placeholder is the service name, bound after the computer name.
                 strSQL = strSQL & " ,?"
-                strSQL = strSQL & " , " & infService(int1).intStatflg.ToString()
-                strSQL = strSQL & " , " & infService(int1).intInstallflg.ToString()
+                strSQL = strSQL & " , " & infService(i).intStatflg.ToString()
+                strSQL = strSQL & " , " & infService(i).intInstallflg.ToString()
 
                 strSQL = strSQL & " ) "
 
 
                 dbCmd.CommandText = strSQL
                 dbCmd.Parameters.Clear()
-                dbCmd.Parameters.AddWithValue("@computer_name", If(infService(int1).strComputerName, ""))
+                dbCmd.Parameters.AddWithValue("@computer_name", If(infService(i).strComputerName, ""))
                 ' As with drive names, a trailing space is always appended, and a Nothing service
                 ' name is stored as a single space.
-                dbCmd.Parameters.AddWithValue("@service_name", infService(int1).strServiceName & " ")
+                dbCmd.Parameters.AddWithValue("@service_name", infService(i).strServiceName & " ")
                 dbCmd.ExecuteNonQuery()
-            Next int1
+            Next i
 
             MDBPutDataInfoService = eRetCode.ok
 

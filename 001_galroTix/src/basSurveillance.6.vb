@@ -46,7 +46,7 @@ Partial Module basSurveillance
         Dim strDisk As String() = Nothing
         Dim intRecNoDisk As Integer = -1
         Dim strService As String() = Nothing
-        Dim intRecNoSerivce As Integer = -1
+        Dim intRecNoServiceName As Integer = -1
 
         Dim intRecNoDiskGBCount As Integer = 0
         Dim intRecNoDiskParCount As Integer = 0
@@ -397,10 +397,10 @@ Partial Module basSurveillance
 
                 Do While dr.Read = True
 
-                    intRecNoSerivce = intRecNoSerivce + 1
-                    ReDim Preserve strService(intRecNoSerivce)
+                    intRecNoServiceName = intRecNoServiceName + 1
+                    ReDim Preserve strService(intRecNoServiceName)
 
-                    strService(intRecNoSerivce) = pIn2String(dr.Item("service_name"), False, "", False)
+                    strService(intRecNoServiceName) = pIn2String(dr.Item("service_name"), False, "", False)
 
                 Loop
 
@@ -408,7 +408,7 @@ Partial Module basSurveillance
 
             dr.Close()
 
-            For i = 0 To intRecNoSerivce
+            For i = 0 To intRecNoServiceName
 
                 intRecCount = 0
                 intRecNoServiceCount = 0
@@ -439,8 +439,8 @@ Partial Module basSurveillance
                         End If
 
 
-                        ' Any status other than pINT_RUNNING counts as stopped.
-                        If pIn2Number(dr.Item("stat_flg")) = pINT_RUNNING Then
+                        ' Any status other than mINT_RUNNING counts as stopped.
+                        If pIn2Number(dr.Item("stat_flg")) = mINT_RUNNING Then
                             intRecNoServiceCount = 0
                         Else
                             intRecNoServiceCount = intRecNoServiceCount + 1
@@ -492,22 +492,22 @@ Partial Module basSurveillance
                 intMinuteCalcLastTimeBefore = 0
                 ' mdatDefault means no send has been recorded for this metric, so it is reported
                 ' at once, with no "previous send" line.
-                If infKanshiSatus._normalDates.d02_CPUDate = mdatDefault Then
+                If infKanshiSatus.infSendDate.d02_CPUDate = mdatDefault Then
 
                     bolTargetData = True
 
-                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus._normalDates.d02_CPUDate, infDataRecInsert.datSearch)
+                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDate.d02_CPUDate, infDataRecInsert.datSearch)
                     intMinuteCalcLastTime = intMinuteCalcLastTimeBefore
                 Else
 
                     ' Minutes from the last send to the window start. Example: last send 10:00 and
                     ' window start 13:00 give 180.
-                    intMinuteCalcLastTime = DateDiff(DateInterval.Minute, infKanshiSatus._normalDates.d02_CPUDate, infDataRecInsert.datSearch)
+                    intMinuteCalcLastTime = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDate.d02_CPUDate, infDataRecInsert.datSearch)
 
-                    ' Minutes between the stored peak and normal dates. A zero gap falls back to
+                    ' Minutes between the previous and the last send. A zero gap falls back to
                     ' the current elapsed time, and the average below then equals that elapsed
                     ' time.
-                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus._peakDates.d02_CPUDate, infKanshiSatus._normalDates.d02_CPUDate)
+                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDateBefore.d02_CPUDate, infKanshiSatus.infSendDate.d02_CPUDate)
                     If intMinuteCalcLastTimeBefore = 0 Then
                         intMinuteCalcLastTimeBefore = intMinuteCalcLastTime
                     End If
@@ -518,7 +518,7 @@ Partial Module basSurveillance
 
                         bolTargetData = True
 
-                        strTargetCalcTime = vbCrLf & "　　前回送信 : " & infKanshiSatus._normalDates.d02_CPUDate.ToString(mFORMAT_YMDHMS)
+                        strTargetCalcTime = vbCrLf & "　　前回送信 : " & infKanshiSatus.infSendDate.d02_CPUDate.ToString(mFORMAT_YMDHMS)
 
                         ' 1440 minutes or more is shown in days, anything less in hours. Example:
                         ' 180 minutes shows 180/60 = 3 hours; 2880 minutes shows 2 days.
@@ -539,7 +539,7 @@ Partial Module basSurveillance
                     pAddString(infDataRec.strCPU & strTargetCalcTime, strBodyBase, False, True)
 
                     intThresholdOverNumOn = intThresholdOverNumOn + 1
-                    infKanshiSatus._normalDates.d02_CPUflg = True
+                    infKanshiSatus.infSendDate.d02_CPUflg = True
                     ' Mean of the two gaps. Example: 180 and 120 give 150.
                     infKanshiSatus.i02_CPUAvg = (intMinuteCalcLastTime + intMinuteCalcLastTimeBefore) / 2
 
@@ -554,17 +554,17 @@ Partial Module basSurveillance
                 strTargetCalcTime = ""
 
                 intMinuteCalcLastTimeBefore = 0
-                If infKanshiSatus._normalDates.d03_MemoryDate = mdatDefault Then
+                If infKanshiSatus.infSendDate.d03_MemoryDate = mdatDefault Then
 
                     bolTargetData = True
 
-                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus._normalDates.d03_MemoryDate, infDataRecInsert.datSearch)
+                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDate.d03_MemoryDate, infDataRecInsert.datSearch)
                     intMinuteCalcLastTime = intMinuteCalcLastTimeBefore
                 Else
 
-                    intMinuteCalcLastTime = DateDiff(DateInterval.Minute, infKanshiSatus._normalDates.d03_MemoryDate, infDataRecInsert.datSearch)
+                    intMinuteCalcLastTime = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDate.d03_MemoryDate, infDataRecInsert.datSearch)
 
-                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus._peakDates.d03_MemoryDate, infKanshiSatus._normalDates.d03_MemoryDate)
+                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDateBefore.d03_MemoryDate, infKanshiSatus.infSendDate.d03_MemoryDate)
                     If intMinuteCalcLastTimeBefore = 0 Then
                         intMinuteCalcLastTimeBefore = intMinuteCalcLastTime
                     End If
@@ -573,7 +573,7 @@ Partial Module basSurveillance
 
                         bolTargetData = True
 
-                        strTargetCalcTime = vbCrLf & "　　前回送信 : " & infKanshiSatus._normalDates.d03_MemoryDate.ToString(mFORMAT_YMDHMS)
+                        strTargetCalcTime = vbCrLf & "　　前回送信 : " & infKanshiSatus.infSendDate.d03_MemoryDate.ToString(mFORMAT_YMDHMS)
 
                         If intMinuteCalcLastTime >= intOneDayMinute Then
                             strTargetCalcTime &= " - " & (intMinuteCalcLastTime / intOneDayMinute).ToString(mFORMAT_NUM2) & " 日 経過"
@@ -591,7 +591,7 @@ Partial Module basSurveillance
                     pAddString(infDataRec.strMemory & strTargetCalcTime, strBodyBase, False, True)
 
                     intThresholdOverNumOn = intThresholdOverNumOn + 1
-                    infKanshiSatus._normalDates.d03_Memoryflg = True
+                    infKanshiSatus.infSendDate.d03_Memoryflg = True
                     infKanshiSatus.i03_MemoryAvg = (intMinuteCalcLastTime + intMinuteCalcLastTimeBefore) / 2
 
                 End If
@@ -603,15 +603,15 @@ Partial Module basSurveillance
                 strTargetCalcTime = ""
 
                 intMinuteCalcLastTimeBefore = 0
-                If infKanshiSatus._normalDates.d04_Network_SendDate = mdatDefault Then
+                If infKanshiSatus.infSendDate.d04_Network_SendDate = mdatDefault Then
                     bolTargetData = True
-                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus._normalDates.d04_Network_SendDate, infDataRecInsert.datSearch)
+                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDate.d04_Network_SendDate, infDataRecInsert.datSearch)
                     intMinuteCalcLastTime = intMinuteCalcLastTimeBefore
                 Else
 
-                    intMinuteCalcLastTime = DateDiff(DateInterval.Minute, infKanshiSatus._normalDates.d04_Network_SendDate, infDataRecInsert.datSearch)
+                    intMinuteCalcLastTime = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDate.d04_Network_SendDate, infDataRecInsert.datSearch)
 
-                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus._peakDates.d04_Network_SendDate, infKanshiSatus._normalDates.d04_Network_SendDate)
+                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDateBefore.d04_Network_SendDate, infKanshiSatus.infSendDate.d04_Network_SendDate)
                     If intMinuteCalcLastTimeBefore = 0 Then
                         intMinuteCalcLastTimeBefore = intMinuteCalcLastTime
                     End If
@@ -619,7 +619,7 @@ Partial Module basSurveillance
                     If intMinuteCalcLastTime >= infSetting.int04_Network_SendMinuteCalc Then
                         bolTargetData = True
 
-                        strTargetCalcTime = vbCrLf & "　　前回送信 : " & infKanshiSatus._normalDates.d04_Network_SendDate.ToString(mFORMAT_YMDHMS)
+                        strTargetCalcTime = vbCrLf & "　　前回送信 : " & infKanshiSatus.infSendDate.d04_Network_SendDate.ToString(mFORMAT_YMDHMS)
 
                         If intMinuteCalcLastTime >= intOneDayMinute Then
                             strTargetCalcTime &= " - " & (intMinuteCalcLastTime / intOneDayMinute).ToString(mFORMAT_NUM2) & " 日 経過"
@@ -637,7 +637,7 @@ Partial Module basSurveillance
                     pAddString(infDataRec.strNWSend & strTargetCalcTime, strBodyBase, False, True)
 
                     intThresholdOverNumOn = intThresholdOverNumOn + 1
-                    infKanshiSatus._normalDates.d04_Network_Sendflg = True
+                    infKanshiSatus.infSendDate.d04_Network_Sendflg = True
                     infKanshiSatus.i04_Network_SendAvg = (intMinuteCalcLastTime + intMinuteCalcLastTimeBefore) / 2
 
                 End If
@@ -649,17 +649,17 @@ Partial Module basSurveillance
                 strTargetCalcTime = ""
 
                 intMinuteCalcLastTimeBefore = 0
-                If infKanshiSatus._normalDates.d05_Network_ReceivedDate = mdatDefault Then
+                If infKanshiSatus.infSendDate.d05_Network_ReceivedDate = mdatDefault Then
 
                     bolTargetData = True
 
-                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus._normalDates.d05_Network_ReceivedDate, infDataRecInsert.datSearch)
+                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDate.d05_Network_ReceivedDate, infDataRecInsert.datSearch)
                     intMinuteCalcLastTime = intMinuteCalcLastTimeBefore
                 Else
 
-                    intMinuteCalcLastTime = DateDiff(DateInterval.Minute, infKanshiSatus._normalDates.d05_Network_ReceivedDate, infDataRecInsert.datSearch)
+                    intMinuteCalcLastTime = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDate.d05_Network_ReceivedDate, infDataRecInsert.datSearch)
 
-                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus._peakDates.d05_Network_ReceivedDate, infKanshiSatus._normalDates.d05_Network_ReceivedDate)
+                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDateBefore.d05_Network_ReceivedDate, infKanshiSatus.infSendDate.d05_Network_ReceivedDate)
                     If intMinuteCalcLastTimeBefore = 0 Then
                         intMinuteCalcLastTimeBefore = intMinuteCalcLastTime
                     End If
@@ -667,7 +667,7 @@ Partial Module basSurveillance
                     If intMinuteCalcLastTime >= infSetting.int05_Network_ReceivedMinuteCalc Then
                         bolTargetData = True
 
-                        strTargetCalcTime = vbCrLf & "　　前回送信 : " & infKanshiSatus._normalDates.d05_Network_ReceivedDate.ToString(mFORMAT_YMDHMS)
+                        strTargetCalcTime = vbCrLf & "　　前回送信 : " & infKanshiSatus.infSendDate.d05_Network_ReceivedDate.ToString(mFORMAT_YMDHMS)
 
                         If intMinuteCalcLastTime >= intOneDayMinute Then
                             strTargetCalcTime &= " - " & (intMinuteCalcLastTime / intOneDayMinute).ToString(mFORMAT_NUM2) & " 日 経過"
@@ -685,7 +685,7 @@ Partial Module basSurveillance
                     pAddString(infDataRec.strNWReceived & strTargetCalcTime, strBodyBase, False, True)
 
                     intThresholdOverNumOn = intThresholdOverNumOn + 1
-                    infKanshiSatus._normalDates.d05_Network_Receivedflg = True
+                    infKanshiSatus.infSendDate.d05_Network_Receivedflg = True
                     infKanshiSatus.i05_Network_ReceivedAvg = (intMinuteCalcLastTime + intMinuteCalcLastTimeBefore) / 2
 
                 End If
@@ -698,15 +698,15 @@ Partial Module basSurveillance
                 strTargetCalcTime = ""
 
                 intMinuteCalcLastTimeBefore = 0
-                If infKanshiSatus._normalDates.d06_Disk_IODate = mdatDefault Then
+                If infKanshiSatus.infSendDate.d06_Disk_IODate = mdatDefault Then
                     bolTargetData = True
-                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus._normalDates.d06_Disk_IODate, infDataRecInsert.datSearch)
+                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDate.d06_Disk_IODate, infDataRecInsert.datSearch)
                     intMinuteCalcLastTime = intMinuteCalcLastTimeBefore
                 Else
 
-                    intMinuteCalcLastTime = DateDiff(DateInterval.Minute, infKanshiSatus._normalDates.d06_Disk_IODate, infDataRecInsert.datSearch)
+                    intMinuteCalcLastTime = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDate.d06_Disk_IODate, infDataRecInsert.datSearch)
 
-                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus._peakDates.d06_Disk_IODate, infKanshiSatus._normalDates.d06_Disk_IODate)
+                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDateBefore.d06_Disk_IODate, infKanshiSatus.infSendDate.d06_Disk_IODate)
                     If intMinuteCalcLastTimeBefore = 0 Then
                         intMinuteCalcLastTimeBefore = intMinuteCalcLastTime
                     End If
@@ -714,7 +714,7 @@ Partial Module basSurveillance
                     If intMinuteCalcLastTime >= infSetting.int06_Disk_IOMinuteCalc Then
                         bolTargetData = True
 
-                        strTargetCalcTime = vbCrLf & "　　前回送信 : " & infKanshiSatus._normalDates.d06_Disk_IODate.ToString(mFORMAT_YMDHMS)
+                        strTargetCalcTime = vbCrLf & "　　前回送信 : " & infKanshiSatus.infSendDate.d06_Disk_IODate.ToString(mFORMAT_YMDHMS)
 
                         If intMinuteCalcLastTime >= intOneDayMinute Then
                             strTargetCalcTime &= " - " & (intMinuteCalcLastTime / intOneDayMinute).ToString(mFORMAT_NUM2) & " 日 経過"
@@ -732,7 +732,7 @@ Partial Module basSurveillance
                     pAddString(infDataRec.strDiskIO & strTargetCalcTime, strBodyBase, False, True)
 
                     intThresholdOverNumOn = intThresholdOverNumOn + 1
-                    infKanshiSatus._normalDates.d06_Disk_IOflg = True
+                    infKanshiSatus.infSendDate.d06_Disk_IOflg = True
                     infKanshiSatus.i06_Disk_IOAvg = (intMinuteCalcLastTime + intMinuteCalcLastTimeBefore) / 2
 
                 End If
@@ -748,17 +748,17 @@ Partial Module basSurveillance
                 strTargetCalcTime = ""
 
                 intMinuteCalcLastTimeBefore = 0
-                If infKanshiSatus._normalDates.d10_DiskDate = mdatDefault Then
+                If infKanshiSatus.infSendDate.d10_DiskDate = mdatDefault Then
 
                     bolTargetData = True
 
-                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus._normalDates.d10_DiskDate, infDataRecInsert.datSearch)
+                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDate.d10_DiskDate, infDataRecInsert.datSearch)
                     intMinuteCalcLastTime = intMinuteCalcLastTimeBefore
                 Else
 
-                    intMinuteCalcLastTime = DateDiff(DateInterval.Minute, infKanshiSatus._normalDates.d10_DiskDate, infDataRecInsert.datSearch)
+                    intMinuteCalcLastTime = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDate.d10_DiskDate, infDataRecInsert.datSearch)
 
-                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus._peakDates.d10_DiskDate, infKanshiSatus._normalDates.d10_DiskDate)
+                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDateBefore.d10_DiskDate, infKanshiSatus.infSendDate.d10_DiskDate)
                     If intMinuteCalcLastTimeBefore = 0 Then
                         intMinuteCalcLastTimeBefore = intMinuteCalcLastTime
                     End If
@@ -767,7 +767,7 @@ Partial Module basSurveillance
 
                         bolTargetData = True
 
-                        strTargetCalcTime = vbCrLf & "　　前回送信 : " & infKanshiSatus._normalDates.d10_DiskDate.ToString(mFORMAT_YMDHMS)
+                        strTargetCalcTime = vbCrLf & "　　前回送信 : " & infKanshiSatus.infSendDate.d10_DiskDate.ToString(mFORMAT_YMDHMS)
 
                         If intMinuteCalcLastTime >= intOneDayMinute Then
                             strTargetCalcTime &= " - " & (intMinuteCalcLastTime / intOneDayMinute).ToString(mFORMAT_NUM2) & " 日 経過"
@@ -784,7 +784,7 @@ Partial Module basSurveillance
                     pAddString(strBodyDiskGB & strTargetCalcTime, strBodyBase, False, True)
 
                     intThresholdOverNumOn = intThresholdOverNumOn + 1
-                    infKanshiSatus._normalDates.d10_Diskflg = True
+                    infKanshiSatus.infSendDate.d10_Diskflg = True
                     infKanshiSatus.i10_DiskAvg = (intMinuteCalcLastTime + intMinuteCalcLastTimeBefore) / 2
 
                 End If
@@ -796,17 +796,17 @@ Partial Module basSurveillance
                 strTargetCalcTime = ""
 
                 intMinuteCalcLastTimeBefore = 0
-                If infKanshiSatus._normalDates.d10_DiskDate = mdatDefault Then
+                If infKanshiSatus.infSendDate.d10_DiskDate = mdatDefault Then
 
                     bolTargetData = True
 
-                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus._normalDates.d10_DiskDate, infDataRecInsert.datSearch)
+                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDate.d10_DiskDate, infDataRecInsert.datSearch)
                     intMinuteCalcLastTime = intMinuteCalcLastTimeBefore
                 Else
 
-                    intMinuteCalcLastTime = DateDiff(DateInterval.Minute, infKanshiSatus._normalDates.d10_DiskDate, infDataRecInsert.datSearch)
+                    intMinuteCalcLastTime = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDate.d10_DiskDate, infDataRecInsert.datSearch)
 
-                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus._peakDates.d10_DiskDate, infKanshiSatus._normalDates.d10_DiskDate)
+                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDateBefore.d10_DiskDate, infKanshiSatus.infSendDate.d10_DiskDate)
                     If intMinuteCalcLastTimeBefore = 0 Then
                         intMinuteCalcLastTimeBefore = intMinuteCalcLastTime
                     End If
@@ -815,7 +815,7 @@ Partial Module basSurveillance
 
                         bolTargetData = True
 
-                        strTargetCalcTime = vbCrLf & "　　前回送信 : " & infKanshiSatus._normalDates.d10_DiskDate.ToString(mFORMAT_YMDHMS)
+                        strTargetCalcTime = vbCrLf & "　　前回送信 : " & infKanshiSatus.infSendDate.d10_DiskDate.ToString(mFORMAT_YMDHMS)
 
                         If intMinuteCalcLastTime >= intOneDayMinute Then
                             strTargetCalcTime &= " - " & (intMinuteCalcLastTime / intOneDayMinute).ToString(mFORMAT_NUM2) & " 日 経過"
@@ -832,7 +832,7 @@ Partial Module basSurveillance
                     pAddString(strBodyDiskPar & strTargetCalcTime, strBodyBase, False, True)
 
                     intThresholdOverNumOn = intThresholdOverNumOn + 1
-                    infKanshiSatus._normalDates.d10_Diskflg = True
+                    infKanshiSatus.infSendDate.d10_Diskflg = True
                     infKanshiSatus.i10_DiskAvg = (intMinuteCalcLastTime + intMinuteCalcLastTimeBefore) / 2
 
                 End If
@@ -847,17 +847,17 @@ Partial Module basSurveillance
 
                 intMinuteCalcLastTimeBefore = 0
                 ' Stopped services use the same scheme with the d99 status date.
-                If infKanshiSatus._normalDates.d99_ServiceDate = mdatDefault Then
+                If infKanshiSatus.infSendDate.d99_ServiceDate = mdatDefault Then
 
                     bolTargetData = True
 
-                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus._normalDates.d99_ServiceDate, infDataRecInsert.datSearch)
+                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDate.d99_ServiceDate, infDataRecInsert.datSearch)
                     intMinuteCalcLastTime = intMinuteCalcLastTimeBefore
                 Else
 
-                    intMinuteCalcLastTime = DateDiff(DateInterval.Minute, infKanshiSatus._normalDates.d99_ServiceDate, infDataRecInsert.datSearch)
+                    intMinuteCalcLastTime = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDate.d99_ServiceDate, infDataRecInsert.datSearch)
 
-                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus._peakDates.d99_ServiceDate, infKanshiSatus._normalDates.d99_ServiceDate)
+                    intMinuteCalcLastTimeBefore = DateDiff(DateInterval.Minute, infKanshiSatus.infSendDateBefore.d99_ServiceDate, infKanshiSatus.infSendDate.d99_ServiceDate)
                     If intMinuteCalcLastTimeBefore = 0 Then
                         intMinuteCalcLastTimeBefore = intMinuteCalcLastTime
                     End If
@@ -866,7 +866,7 @@ Partial Module basSurveillance
 
                         bolTargetData = True
 
-                        strTargetCalcTime = vbCrLf & "　　前回送信 : " & infKanshiSatus._normalDates.d99_ServiceDate.ToString(mFORMAT_YMDHMS)
+                        strTargetCalcTime = vbCrLf & "　　前回送信 : " & infKanshiSatus.infSendDate.d99_ServiceDate.ToString(mFORMAT_YMDHMS)
 
                         If intMinuteCalcLastTime >= intOneDayMinute Then
                             strTargetCalcTime &= " - " & (intMinuteCalcLastTime / intOneDayMinute).ToString(mFORMAT_NUM2) & " 日 経過"
@@ -883,7 +883,7 @@ Partial Module basSurveillance
                     pAddString(strBodyService & strTargetCalcTime, strBodyBase, False, True)
 
                     intThresholdOverNumOn = intThresholdOverNumOn + 1
-                    infKanshiSatus._normalDates.d99_Serviceflg = True
+                    infKanshiSatus.infSendDate.d99_Serviceflg = True
                     infKanshiSatus.i99_ServiceAvg = (intMinuteCalcLastTime + intMinuteCalcLastTimeBefore) / 2
 
                 End If

@@ -169,8 +169,8 @@ Partial Module basSurveillance
         Public strComputerName As String
         Public datStartKanshi As DateTime
         Public dblCount As Double       'Average Count
-        Public _normalDates As minfDate
-        Public _peakDates As minfDate
+        Public infSendDate As minfDate
+        Public infSendDateBefore As minfDate
         Public i02_CPUAvg As Double '02    '基本
         Public i03_MemoryAvg As Double '03    '基本
         Public i04_Network_SendAvg As Double '04    '基本
@@ -188,8 +188,8 @@ Partial Module basSurveillance
     ''' </summary>
     Private Function MDBCompress() As eRetCode
         MDBCompress = eRetCode.failed
-        Dim nowYMD As Long = pIn2Number(pIn2String(Now, False, "yyyyMMDD", False))
-        Dim secondYMD As Long = pIn2Number(pIn2String(Now, False, "yyyyMMDD", False))
+        Dim lngMarkerYMD As Long = pIn2Number(pIn2String(Now, False, "yyyyMMDD", False))
+        Dim lngNowYMD As Long = pIn2Number(pIn2String(Now, False, "yyyyMMDD", False))
         Dim strPath As String
         Dim strPathFileMDB As String
 
@@ -201,10 +201,10 @@ Partial Module basSurveillance
         infFile = pGetFileInfo(strPathFileMDB, False, True)
 
         '実行日時取得
-        pGetSaveDeleteYMD(mFILE_GET, nowYMD, mFILE_YMD_COMPRESS_MDB)
+        pGetSaveDeleteYMD(mFILE_GET, lngMarkerYMD, mFILE_YMD_COMPRESS_MDB)
         ' Both numbers come from the same clock and format, so they normally differ only when the
-        ' lookup above has changed nowYMD. A match skips all work and still reports ok.
-        If nowYMD = secondYMD Then
+        ' lookup above has changed lngMarkerYMD. A match skips all work and still reports ok.
+        If lngMarkerYMD = lngNowYMD Then
             Return eRetCode.ok
         End If
 
@@ -236,8 +236,8 @@ Partial Module basSurveillance
     Private Function MDBDeleteData(infSetting As pinfSetting) As eRetCode
         MDBDeleteData = eRetCode.failed
         Dim intLogDeleteMonth As Integer = infSetting.int51_LogDeleteMonth
-        Dim nowYMD As Long = pIn2Number(pIn2String(Now, False, "yyyyMMDD", False))
-        Dim secondYMD As Long = pIn2Number(pIn2String(Now, False, "yyyyMMDD", False))
+        Dim lngMarkerYMD As Long = pIn2Number(pIn2String(Now, False, "yyyyMMDD", False))
+        Dim lngNowYMD As Long = pIn2Number(pIn2String(Now, False, "yyyyMMDD", False))
 
         Dim strSQL As String = ""
         Dim mySqlCmd As New OleDb.OleDbCommand
@@ -251,9 +251,9 @@ Partial Module basSurveillance
         If intLogDeleteMonth > 36 Then intLogDeleteMonth = 36
 
         '実行日時取得
-        pGetSaveDeleteYMD(mFILE_GET, nowYMD, mFILE_YMD_DEL_MDB_DATA)
+        pGetSaveDeleteYMD(mFILE_GET, lngMarkerYMD, mFILE_YMD_DEL_MDB_DATA)
         ' Same once-per-marker guard as in MDBCompress.
-        If nowYMD = secondYMD Then
+        If lngMarkerYMD = lngNowYMD Then
             Return eRetCode.ok
         End If
 
@@ -592,8 +592,8 @@ Partial Module basSurveillance
     '古いログを削除する
     Private Sub DelFileLogFolder(strPath As String, infSetting As pinfSetting)
         Dim intLogDeleteMonth As Integer = infSetting.int51_LogDeleteMonth
-        Dim strDeleteYMD As Long = 0
-        Dim nowYMD As Long
+        Dim lngDeleteYM As Long = 0
+        Dim lngFolderYM As Long
         Dim strFolder() As String = Nothing
         Dim strFolderOnly As String
         Dim intNo As Integer = 0
@@ -602,9 +602,9 @@ Partial Module basSurveillance
         If intLogDeleteMonth <= 0 Then intLogDeleteMonth = 12
         ' The cut-off is a yyyyMM number. With 12 months it is the same month one year earlier,
         ' and that month's folder is kept, because only smaller numbers are deleted.
-        strDeleteYMD = pIn2Number(Format(DateAdd(DateInterval.Month, (0 - intLogDeleteMonth), Now), "yyyyMM"))
+        lngDeleteYM = pIn2Number(Format(DateAdd(DateInterval.Month, (0 - intLogDeleteMonth), Now), "yyyyMM"))
 
-        PutLog("ログファイル削除 : " & strDeleteYMD.ToString & " より以前", False, True, False)
+        PutLog("ログファイル削除 : " & lngDeleteYM.ToString & " より以前", False, True, False)
 
         Try
             '対象フォルダを一覧
@@ -614,12 +614,12 @@ Partial Module basSurveillance
             '削除日を超えてたら削除
             For intNo = 0 To strFolder.Length - 1
                 strFolderOnly = pGetFilePathName2LastPathNameNet(strFolder(intNo))
-                nowYMD = pIn2Number(strFolderOnly)
+                lngFolderYM = pIn2Number(strFolderOnly)
                 ' Folder names that convert to 0 are skipped. Any other folder whose name converts
                 ' to a nonzero number below the cut-off is deleted as well.
-                If nowYMD = 0 Then Continue For
+                If lngFolderYM = 0 Then Continue For
 
-                If nowYMD < strDeleteYMD Then
+                If lngFolderYM < lngDeleteYM Then
                     pFolderDelete(strFolder(intNo))
                 End If
             Next
@@ -640,37 +640,37 @@ Partial Module basSurveillance
         Dim sw As System.IO.StreamWriter = Nothing
 
         Dim strShareFolderBase As String = infSetting.str22_ShareFolderSendLogFolder
-        Dim strMDB_Pc As String = infSetting.strFileLogBase
-        Dim strMDB_Base As String = ""
-        Dim strMDB_Disk As String = infSetting.strFileLogDisk
-        Dim strMDB_DiskBase As String = ""
-        Dim strMDB_Service As String = infSetting.strFileLogService
-        Dim strMDB_ServiceBase As String = ""
+        Dim strLogBase As String = infSetting.strFileLogBase
+        Dim strLogBaseTo As String = ""
+        Dim strLogDisk As String = infSetting.strFileLogDisk
+        Dim strLogDiskTo As String = ""
+        Dim strLogService As String = infSetting.strFileLogService
+        Dim strLogServiceTo As String = ""
         ' The share subfolder is named from infSetting.datSearch, not from the current time.
-        Dim strMDBFolder As String = infSetting.datSearch.ToString("yyyyMM")
+        Dim strMonthFolder As String = infSetting.datSearch.ToString("yyyyMM")
 
-        strShareFolderBase = pAdd_PathFileNet(strShareFolderBase, strMDBFolder)
+        strShareFolderBase = pAdd_PathFileNet(strShareFolderBase, strMonthFolder)
         pCreateFolder(strShareFolderBase)
         ' A log path that was never set turns into a "REM No File" line instead of a COPY.
-        If IsNothing(strMDB_Pc) Then
-            strMDB_Base = ""
+        If IsNothing(strLogBase) Then
+            strLogBaseTo = ""
         Else
-            strName = pGetFilePathName2FileNameNet(strMDB_Pc)
-            strMDB_Base = pAdd_PathFileNet(strShareFolderBase, strName)
+            strName = pGetFilePathName2FileNameNet(strLogBase)
+            strLogBaseTo = pAdd_PathFileNet(strShareFolderBase, strName)
         End If
 
-        If IsNothing(strMDB_Disk) Then
-            strMDB_DiskBase = ""
+        If IsNothing(strLogDisk) Then
+            strLogDiskTo = ""
         Else
-            strName = pGetFilePathName2FileNameNet(strMDB_Disk)
-            strMDB_DiskBase = pAdd_PathFileNet(strShareFolderBase, strName)
+            strName = pGetFilePathName2FileNameNet(strLogDisk)
+            strLogDiskTo = pAdd_PathFileNet(strShareFolderBase, strName)
         End If
 
-        If IsNothing(strMDB_Service) Then
-            strMDB_ServiceBase = ""
+        If IsNothing(strLogService) Then
+            strLogServiceTo = ""
         Else
-            strName = pGetFilePathName2FileNameNet(strMDB_Service)
-            strMDB_ServiceBase = pAdd_PathFileNet(strShareFolderBase, strName)
+            strName = pGetFilePathName2FileNameNet(strLogService)
+            strLogServiceTo = pAdd_PathFileNet(strShareFolderBase, strName)
         End If
 
         Try
@@ -687,26 +687,26 @@ Partial Module basSurveillance
             sw.WriteLine("REM ----+----+----+----+----+----+----+----+----+----+")
             sw.WriteLine("")
             sw.WriteLine("REM Base")
-            If strMDB_Base.Length = 0 Then
+            If strLogBaseTo.Length = 0 Then
                 sw.WriteLine("REM No File")
             Else
                 ' Both paths are quoted so that spaces survive. /Y overwrites an existing copy on
                 ' the share without prompting.
-                sw.WriteLine("COPY """ & strMDB_Pc & """ """ & strMDB_Base & """ /Y ")
+                sw.WriteLine("COPY """ & strLogBase & """ """ & strLogBaseTo & """ /Y ")
             End If
             sw.WriteLine("")
             sw.WriteLine("REM Disk")
-            If strMDB_DiskBase.Length = 0 Then
+            If strLogDiskTo.Length = 0 Then
                 sw.WriteLine("REM No File")
             Else
-                sw.WriteLine("COPY """ & strMDB_Disk & """ """ & strMDB_DiskBase & """ /Y ")
+                sw.WriteLine("COPY """ & strLogDisk & """ """ & strLogDiskTo & """ /Y ")
             End If
             sw.WriteLine("")
             sw.WriteLine("REM Service")
-            If strMDB_ServiceBase.Length = 0 Then
+            If strLogServiceTo.Length = 0 Then
                 sw.WriteLine("REM No File")
             Else
-                sw.WriteLine("COPY """ & strMDB_Service & """ """ & strMDB_ServiceBase & """ /Y ")
+                sw.WriteLine("COPY """ & strLogService & """ """ & strLogServiceTo & """ /Y ")
             End If
             sw.WriteLine("")
             sw.WriteLine("exit 0")

@@ -134,10 +134,10 @@ Partial Module basSurveillance
     Private mbolinfDisk As Boolean = False
     Private minfCPU As PerformanceCounter = Nothing
     Private minfDisk As PerformanceCounter = Nothing
-    Private pINT_STOP As Integer = 0
-    Private pINT_RUNNING As Integer = 1
-    Private pINT_NO_SERVICE As Integer = 0
-    Private pINT_OK_SERVICE As Integer = 1
+    Private mINT_STOP As Integer = 0
+    Private mINT_RUNNING As Integer = 1
+    Private mINT_NO_SERVICE As Integer = 0
+    Private mINT_OK_SERVICE As Integer = 1
 
     <STAThread()>
     Public Sub Main()
