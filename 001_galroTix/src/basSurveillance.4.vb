@@ -268,15 +268,15 @@ Partial Module basSurveillance
         infDataRecPC.int13ThresholdOverDriveOther_GBNum = infSetting.int13_DiskOther_LIMIT_GB
 
         ' CheckInfoPC only ever sets flags to 1, so they must start at 0 here.
-        infDataRecPC.int02ThresholdOverCPUflg = 0
-        infDataRecPC.int03ThresholdOverMemoryflg = 0
-        infDataRecPC.int04ThresholdOverNWSendflg = 0
-        infDataRecPC.int05ThresholdOverNWReceivedflg = 0
-        infDataRecPC.int06ThresholdOverDiskIOflg = 0
-        infDataRecPC.int12ThresholdOverDriveC_GBflg = 0
-        infDataRecPC.int10ThresholdOverDriveC_Parflg = 0
-        infDataRecPC.int13ThresholdOverDriveOther_GBflg = 0
-        infDataRecPC.int11ThresholdOverDriveOther_Parflg = 0
+        infDataRecPC.int02ThresholdOverCPUflg = mINT_UNDER
+        infDataRecPC.int03ThresholdOverMemoryflg = mINT_UNDER
+        infDataRecPC.int04ThresholdOverNWSendflg = mINT_UNDER
+        infDataRecPC.int05ThresholdOverNWReceivedflg = mINT_UNDER
+        infDataRecPC.int06ThresholdOverDiskIOflg = mINT_UNDER
+        infDataRecPC.int12ThresholdOverDriveC_GBflg = mINT_UNDER
+        infDataRecPC.int10ThresholdOverDriveC_Parflg = mINT_UNDER
+        infDataRecPC.int13ThresholdOverDriveOther_GBflg = mINT_UNDER
+        infDataRecPC.int11ThresholdOverDriveOther_Parflg = mINT_UNDER
 
         ReDim infDataRecDisk(0)
 
@@ -367,11 +367,11 @@ Partial Module basSurveillance
                     infDataRecPC.int10ThresholdOverDriveC_Parflg = infDataRecDisk(i).intThresholdOverDriveParflg
                 Case Else
                     '１つでもNGのドライブがあればC以外をNGとする。
-                    If infDataRecDisk(i).intThresholdOverDriveGBflg = 1 Then
+                    If infDataRecDisk(i).intThresholdOverDriveGBflg = mINT_OVER Then
                         infDataRecPC.int13ThresholdOverDriveOther_GBflg = infDataRecDisk(i).intThresholdOverDriveGBflg
                     End If
 
-                    If infDataRecDisk(i).intThresholdOverDriveParflg = 1 Then
+                    If infDataRecDisk(i).intThresholdOverDriveParflg = mINT_OVER Then
                         infDataRecPC.int11ThresholdOverDriveOther_Parflg = infDataRecDisk(i).intThresholdOverDriveParflg
                     End If
             End Select
@@ -391,23 +391,23 @@ Partial Module basSurveillance
     Private Sub CheckInfoPC(infSetting As pinfSetting, ByRef rinfPC As pinfDataRecPC)
         ' The comparisons are strict: a value equal to its threshold is not flagged.
         If rinfPC.sgnCPUPar > infSetting.int02_CPUPar Then
-            rinfPC.int02ThresholdOverCPUflg = 1
+            rinfPC.int02ThresholdOverCPUflg = mINT_OVER
         End If
 
         If rinfPC.sgnMemoryPar > infSetting.int03_MemoryPar Then
-            rinfPC.int03ThresholdOverMemoryflg = 1
+            rinfPC.int03ThresholdOverMemoryflg = mINT_OVER
         End If
 
         If rinfPC.sgnNWSendPar > infSetting.int04_Network_SendPar Then
-            rinfPC.int04ThresholdOverNWSendflg = 1
+            rinfPC.int04ThresholdOverNWSendflg = mINT_OVER
         End If
 
         If rinfPC.sgnNWReceivedPar > infSetting.int05_Network_ReceivedPar Then
-            rinfPC.int05ThresholdOverNWReceivedflg = 1
+            rinfPC.int05ThresholdOverNWReceivedflg = mINT_OVER
         End If
 
         If rinfPC.sgnDiskIOPar > infSetting.int06_Disk_IOPar Then
-            rinfPC.int06ThresholdOverDiskIOflg = 1
+            rinfPC.int06ThresholdOverDiskIOflg = mINT_OVER
         End If
     End Sub
 
@@ -467,7 +467,6 @@ Partial Module basSurveillance
     Private Function GetPerformance2DiskIdlePar() As Double
         Dim dblRet As Double
         Dim sgnDiskPFC As Double = 0
-        Dim sgnRet As Double = 0
         Dim i As Integer = 0
         Dim intPFCRec As Integer = 0
 
@@ -491,8 +490,7 @@ Partial Module basSurveillance
             Try
                 For i = 0 To 9
                     Call pSleepDoEvents(10)
-                    sgnRet = minfDisk.NextValue()
-                    sgnDiskPFC += sgnRet
+                    sgnDiskPFC += minfDisk.NextValue()
                     intPFCRec += 1
                 Next i
             Catch ex As Exception
@@ -591,11 +589,11 @@ Partial Module basSurveillance
                         ' The GB limit is a minimum free space: the flag is set when free space is
                         ' below it. The percentage limit is a maximum used share.
                         If rInf(idx).intThresholdOverDriveGBNum > rInf(idx).sgnDriveFreeGB Then
-                            rInf(idx).intThresholdOverDriveGBflg = 1
+                            rInf(idx).intThresholdOverDriveGBflg = mINT_OVER
                         End If
 
                         If rInf(idx).sgnDrivePar > rInf(idx).intThresholdOverDriveParNum Then
-                            rInf(idx).intThresholdOverDriveParflg = 1
+                            rInf(idx).intThresholdOverDriveParflg = mINT_OVER
                         End If
 
                         Exit Select
@@ -725,7 +723,7 @@ Partial Module basSurveillance
             ' second gives seconds since start.
             ci_UpTime = New PerformanceCounter("System", "System Up Time")
             ci_UpTime.NextValue()
-            uptime = TimeSpan.FromSeconds(ci_UpTime.NextValue().ToString)
+            uptime = TimeSpan.FromSeconds(ci_UpTime.NextValue())
             ci_UpTime.Dispose()
             ' Seconds are dropped. For example, 1 day 2 hours 3 minutes gives 1563. A failure
             ' returns 0.

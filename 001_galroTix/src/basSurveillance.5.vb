@@ -479,7 +479,7 @@ Partial Module basSurveillance
         If IsNothing(infService) = True Then
             intCount = 0
         Else
-            intCount = pIn2Number(infService.Length)
+            intCount = infService.Length
         End If
         ' Exits before the Try, so a Nothing or empty array returns failed and nothing is logged.
         ' The disk insert instead returns ok for an empty array.

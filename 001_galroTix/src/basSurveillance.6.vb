@@ -134,7 +134,7 @@ Partial Module basSurveillance
                     End If
 
                     'CPUのしきい値超過件数
-                    If pIn2Number(dr.Item("ThresholdOverCPUflg")) = 0 Then
+                    If pIn2Number(dr.Item("ThresholdOverCPUflg")) = mINT_UNDER Then
                         infDataRec.int02ThresholdOverCPUNum = 0
                     Else
                         infDataRec.int02ThresholdOverCPUNum = infDataRec.int02ThresholdOverCPUNum + 1
@@ -145,7 +145,7 @@ Partial Module basSurveillance
                         End If
                     End If
                     'MEMORYのしきい値超過件数
-                    If pIn2Number(dr.Item("ThresholdOverMemoryflg")) = 0 Then
+                    If pIn2Number(dr.Item("ThresholdOverMemoryflg")) = mINT_UNDER Then
                         infDataRec.int03ThresholdOverMemoryNum = 0
                     Else
                         infDataRec.int03ThresholdOverMemoryNum = infDataRec.int03ThresholdOverMemoryNum + 1
@@ -156,7 +156,7 @@ Partial Module basSurveillance
                         End If
                     End If
                     'NW.Sendのしきい値超過件数
-                    If pIn2Number(dr.Item("ThresholdOverNWSendflg")) = 0 Then
+                    If pIn2Number(dr.Item("ThresholdOverNWSendflg")) = mINT_UNDER Then
                         infDataRec.int04ThresholdOverNWSendNum = 0
                     Else
                         infDataRec.int04ThresholdOverNWSendNum = infDataRec.int04ThresholdOverNWSendNum + 1
@@ -167,7 +167,7 @@ Partial Module basSurveillance
 
                     End If
                     'NW.Receivedのしきい値超過件数
-                    If pIn2Number(dr.Item("ThresholdOverNWReceivedflg")) = 0 Then
+                    If pIn2Number(dr.Item("ThresholdOverNWReceivedflg")) = mINT_UNDER Then
                         infDataRec.int05ThresholdOverNWReceivedNum = 0
                     Else
                         infDataRec.int05ThresholdOverNWReceivedNum = infDataRec.int05ThresholdOverNWReceivedNum + 1
@@ -178,7 +178,7 @@ Partial Module basSurveillance
 
                     End If
                     'Disk I/Oのしきい値超過件数
-                    If pIn2Number(dr.Item("ThresholdOverDiskIOflg")) = 0 Then
+                    If pIn2Number(dr.Item("ThresholdOverDiskIOflg")) = mINT_UNDER Then
                         infDataRec.int06ThresholdOverDiskIONum = 0
                     Else
                         infDataRec.int06ThresholdOverDiskIONum = infDataRec.int06ThresholdOverDiskIONum + 1
@@ -304,7 +304,7 @@ Partial Module basSurveillance
                             Exit Do
                         End If
 
-                        If pIn2Number(dr.Item("ThresholdOverDriveGBflg")) = 0 Then
+                        If pIn2Number(dr.Item("ThresholdOverDriveGBflg")) = mINT_UNDER Then
                             intRecNoDiskGBCount = 0
                         Else
                             intRecNoDiskGBCount = intRecNoDiskGBCount + 1
@@ -315,7 +315,7 @@ Partial Module basSurveillance
 
                         End If
 
-                        If pIn2Number(dr.Item("ThresholdOverDriveParflg")) = 0 Then
+                        If pIn2Number(dr.Item("ThresholdOverDriveParflg")) = mINT_UNDER Then
                             intRecNoDiskParCount = 0
                         Else
                             intRecNoDiskParCount = intRecNoDiskParCount + 1
