@@ -137,7 +137,6 @@ Module basSurveillance
         Try
             If mbolOpenLogFile = False Then
                 Dim strPath As String = pGetPathLog()
-                Dim strfolder As String = ""
 
                 Dim STR_FILE_NM As String = Now.ToString(mFORMAT_YMD_NUM) & "_logError_" & mComputerName & ".csv"
                 mLogSw = New StreamWriter(pAdd_PathFileNet(strPath, STR_FILE_NM), True, System.Text.Encoding.GetEncoding("Shift-JIS"))
@@ -381,7 +380,6 @@ Exit_Path:
 
         Dim strBuffer As String
         Dim intPos As Integer = 0
-        Dim intRec As Double = 0
         Dim strKEY As String
         Dim strValueC As String = ""
         Dim dblValueN As Double = 0
@@ -523,7 +521,6 @@ Exit_Path:
 
         Dim strBuffer As String
         Dim intPos As Integer = 0
-        Dim intRec As Double = 0
         Dim strKEY As String
         Dim strValueC As String = ""
         Dim dblValueN As Double = 0
@@ -613,7 +610,6 @@ Exit_Path:
 
         Dim strBuffer As String
         Dim intPos As Integer = 0
-        Dim intRec As Double = 0
         Dim strKEY As String
         Dim strValueC As String = ""
         Dim dblValueN As Double = 0
@@ -696,7 +692,6 @@ Exit_Path:
         Dim STR_PATH As String = pGetPathSetting()
 
         Dim FILE_SETTING_LOCAL As String = ""
-        Dim FILESTR As String = ""
         'ファイル書き込み
         Dim objWriterS As StreamWriter = Nothing
 
@@ -798,7 +793,6 @@ Exit_Path:
         Dim STR_PATH As String = pGetPathSetting()
 
         Dim STR_FILE As String = pAdd_PathFileNet(STR_PATH, "listService.txt")
-        Dim strBuffer As String = ""
         Dim strRecData As String = ""
         Dim intRec As Integer = -1
 
@@ -882,9 +876,7 @@ Exit_Path:
         Dim STR_PATH As String = pGetPathSetting()
 
         Dim STR_FILE As String = pAdd_PathFileNet(STR_PATH, strFileNm)
-        Dim strBuffer As String = ""
         Dim strRecData As String = ""
-        Dim intRec As Integer = -1
 
         Dim intPos As Integer = 0
 
@@ -1122,7 +1114,6 @@ Exit_Path:
 
         Dim dblPar As Double = 0
         Dim intRec As Integer = 0
-        Dim strErr As String = ""
 
         Dim sngPer As Double = 0
         Dim i As Integer = 0
@@ -1143,7 +1134,6 @@ Exit_Path:
                 mbolinfCpu = True
 
             Catch ex As Exception
-                strErr = ex.Message
                 GetPerformance2CPUIdlePar = 0D
 
                 Exit Function
@@ -1610,8 +1600,6 @@ Exit_Path:
         Dim rRet As eRetCode = eRetCode.failed
         Dim strSQL As String = ""
         Dim mMDBCmd As New System.Data.OleDb.OleDbCommand
-        Dim dtReader As System.Data.OleDb.OleDbDataReader = Nothing
-        Dim strMsg As String = ""
 
         Try
 
@@ -1727,8 +1715,6 @@ Exit_Path:
         Dim rRet As eRetCode = eRetCode.failed
         Dim strSQL As String = ""
         Dim mMDBCmd As New System.Data.OleDb.OleDbCommand
-        Dim dtReader As System.Data.OleDb.OleDbDataReader = Nothing
-        Dim strMsg As String = ""
         Dim i As Integer = 0
 
         Try
@@ -1789,8 +1775,6 @@ Exit_Path:
         Dim rRet As eRetCode = eRetCode.failed
         Dim strSQL As String = ""
         Dim mMDBCmd As New System.Data.OleDb.OleDbCommand
-        Dim dtReader As System.Data.OleDb.OleDbDataReader = Nothing
-        Dim strMsg As String = ""
         Dim i As Integer = 0
         Dim intCnt As Integer = 0
 
@@ -1849,7 +1833,6 @@ Exit_Path:
     End Function
 
     Private Sub MDBCheckThresholdOver(infSetting As pinfSetting)
-        Dim rRet As eRetCode = eRetCode.failed
         Dim strSQL As String = ""
         Dim mMDBCmd As New System.Data.OleDb.OleDbCommand
         Dim datReader As System.Data.OleDb.OleDbDataReader = Nothing
@@ -2484,7 +2467,6 @@ NO_SEND_MAIL:
         Dim strFolderWK As String = pAdd_PathFileNet(strFolder, mPATH_SETTING)
         Dim strFileMDBWK As String = pAdd_PathFileNet(strFolderWK, mFILE_MDB)
         Dim infFile As pinfFile = pGetFileInfo(strFileMDBWK, False, True)
-        Dim dblMDBMB As Double = 0
 
         Call pGetSaveDeleteYMD(mFILE_GET, lngOldYMD, mFILE_YMD_COMPRESS_MDB)
 
@@ -2617,7 +2599,6 @@ NO_SEND_MAIL:
 
         Dim objStreamS As System.IO.StreamWriter = Nothing
         Dim strSend As String = ""
-        Dim datS As DateTime = Now
         Dim bol日付更新 As Boolean = False
         Dim lngNowYMD As Long = pIn2Number(pIn2String(Now, False, mFORMAT_YMD_NUM, False))
 
@@ -2758,7 +2739,6 @@ NO_SEND_MAIL:
 
         Dim objStreamS As System.IO.StreamWriter = Nothing
         Dim strSend As String = ""
-        Dim datS As DateTime = Now
         Dim i As Integer = 0
         Dim bol日付更新 As Boolean = False
         Dim lngNowYMD As Long = pIn2Number(pIn2String(Now, False, mFORMAT_YMD_NUM, False))
@@ -2858,10 +2838,7 @@ NO_SEND_MAIL:
 
         Dim objStreamS As System.IO.StreamWriter = Nothing
         Dim strSend As String = ""
-        Dim datS As DateTime = Now
         Dim i As Integer = 0
-        Dim bol日付更新 As Boolean = False
-        Dim lngNowYMD As Long = pIn2Number(pIn2String(Now, False, mFORMAT_YMD_NUM, False))
 
         ' With no service data, no file is written and strFileLogService stays unset, which the
         ' share copy writes as "No File". This log does not run the folder cleanup.
@@ -3098,7 +3075,6 @@ NO_SEND_MAIL:
     Public Function pSendMailSurveillance(infMail As pinfMail, ByRef rMsg As String, Optional intTimeOut As Integer = 120000) As Integer
 
         Dim rRet As eRetCode = eRetCode.ok
-        Dim intTime As Integer = 0
 
         Dim mSmtpClient As New System.Net.Mail.SmtpClient  'SmtpClient
         Dim mMachineName As String = Environment.MachineName   'コンピュータ名取得
