@@ -728,10 +728,10 @@ Partial Module basSurveillance
     Public Function pSendMailSurveillance(infMail As pinfMail, ByRef rMsg As String, Optional intTimeOut As Integer = 120000) As Integer
         Dim retVal As eRetCode = eRetCode.ok
         Dim smc As New SmtpClient
-        Dim ComputerName As String
+        Dim strComputerName As String
         Dim strBody As String
 
-        ComputerName = System.Environment.MachineName
+        strComputerName = System.Environment.MachineName
 
         PutLog("SendMailSurveillance.メール送信中", False, True, False)
 
@@ -740,7 +740,7 @@ Partial Module basSurveillance
         strBody = infMail.Body
         strBody = strBody & vbNewLine
         strBody = strBody & vbNewLine & "--------------------------------------------------------"
-        strBody = strBody & vbNewLine & "送信コンピュータ:" & ComputerName
+        strBody = strBody & vbNewLine & "送信コンピュータ:" & strComputerName
         strBody = strBody & vbNewLine & "送信日時        :" & Format(Now, mFORMAT_YMDHMS)
         strBody = strBody & vbNewLine & "Application     :" & pGetAppExeName()
         strBody = strBody & vbNewLine & "Version         :" & pGetAppVersion(True)
