@@ -119,17 +119,17 @@ Module basSurveillance
     ''' indents by two spaces, and bolMailSend is not read.
     ''' </summary>
     Private Sub PutLog(strMsg As String, bolMailSend As Boolean, bolHeaderSpace As Boolean, bolErr As Boolean)
-        Dim strTemp As String = Now.ToString(mFORMAT_YMDHMS)
+        Dim strDateTime As String = Now.ToString(mFORMAT_YMDHMS)
         Dim strSpace As String = ""
-        Dim strPutData As String = ""
+        Dim strLogLine As String = ""
 
         If bolHeaderSpace = False Then
             'なにもしない
         Else
             strSpace = mSPACE2
         End If
-        strPutData = strTemp & " : " & strSpace & strMsg
-        Console.WriteLine(strPutData)
+        strLogLine = strDateTime & " : " & strSpace & strMsg
+        Console.WriteLine(strLogLine)
 
         If bolErr = False Then
             Exit Sub
@@ -152,11 +152,11 @@ Module basSurveillance
 
                 mbolOpenLogFile = True
             End If
-            mLogSw.WriteLine(strPutData)
+            mLogSw.WriteLine(strLogLine)
 
-        Catch EXP As Exception
-            Console.WriteLine(strTemp & " : ログファイル出力に失敗しました.")
-            Console.WriteLine(strTemp & " : " & EXP.Message)
+        Catch ex As Exception
+            Console.WriteLine(strDateTime & " : ログファイル出力に失敗しました.")
+            Console.WriteLine(strDateTime & " : " & ex.Message)
         End Try
 
     End Sub
@@ -207,13 +207,13 @@ ExitPath:
             Exit Sub
         End If
 
-        Dim strTemp As String = Now.ToString(mFORMAT_YMDHMS)
+        Dim strDateTimeErr As String = Now.ToString(mFORMAT_YMDHMS)
         Try
             mLogSw.Close()
 
-        Catch EXP As Exception
-            Console.WriteLine(strTemp & " : ログファイル出力に失敗しました.")
-            Console.WriteLine(strTemp & " : " & EXP.Message)
+        Catch ex As Exception
+            Console.WriteLine(strDateTimeErr & " : ログファイル出力に失敗しました.")
+            Console.WriteLine(strDateTimeErr & " : " & ex.Message)
         End Try
     End Sub
 
@@ -783,12 +783,12 @@ Exit_Path:
     End Function
 
     ''' <summary>
-    ''' When bolGet is true, reads listService.txt into strIRServiceName. When it is false, writes
+    ''' When bolGet is true, reads listService.txt into rServiceName. When it is false, writes
     ''' the array out one name per line after a header, including entry 0. If the file is missing or
     ''' unreadable on read, a single empty entry is left, which GetServiceStat treats as no
     ''' services.
     ''' </summary>
-    Public Sub pGetSaveServiceList(bolGet As Boolean, ByRef strIRServiceName() As String)
+    Public Sub pGetSaveServiceList(bolGet As Boolean, ByRef rServiceName() As String)
 
         Dim STR_PATH As String = pGetPathSetting()
 
@@ -799,8 +799,8 @@ Exit_Path:
         Dim intPos As Integer = 0
 
         If bolGet = True Then
-            ReDim strIRServiceName(0)
-            strIRServiceName(0) = ""
+            ReDim rServiceName(0)
+            rServiceName(0) = ""
 
             Dim objReaderS As StreamReader = Nothing
             Try
@@ -822,8 +822,8 @@ Exit_Path:
                             ' intRec starts at -1, so the first name overwrites the empty entry 0
                             ' and the array holds exactly the listed names.
                             intRec = intRec + 1
-                            ReDim Preserve strIRServiceName(intRec)
-                            strIRServiceName(intRec) = strRecData
+                            ReDim Preserve rServiceName(intRec)
+                            rServiceName(intRec) = strRecData
                         End If
 
                     End If
@@ -851,8 +851,8 @@ Exit_Path:
                 objWriterS.WriteLine("#----+----+----+----+----+----+----+----+----+----+")
 
                 objWriterS.WriteLine("")
-                For intRec = 0 To strIRServiceName.Length - 1
-                    objWriterS.WriteLine(strIRServiceName(intRec))
+                For intRec = 0 To rServiceName.Length - 1
+                    objWriterS.WriteLine(rServiceName(intRec))
                 Next
 
                 objWriterS.Close()
@@ -872,7 +872,7 @@ Exit_Path:
     ''' the last one wins. When bolGet is false, rYMD is ignored and today's yyyyMMdd is written.
     ''' </summary>
     Public Sub pGetSaveDeleteYMD(bolGet As Boolean, ByRef rYMD As Long, strFileNm As String)
-        Dim strSec As String = "pGetSaveDeleteYMD_" & strFileNm
+        Dim strProcessNm As String = "pGetSaveDeleteYMD_" & strFileNm
         Dim STR_PATH As String = pGetPathSetting()
 
         Dim STR_FILE As String = pAdd_PathFileNet(STR_PATH, strFileNm)
@@ -908,8 +908,8 @@ Exit_Path:
                 objReaderS = Nothing
 
             Catch ex As Exception
-                Call PutLog(strSec & ".Get.でエラーがありました.", False, True, True)
-                Call PutLog(strSec & ".Get.MESSAGE : " & ex.Message.ToString, False, True, True)
+                Call PutLog(strProcessNm & ".Get.でエラーがありました.", False, True, True)
+                Call PutLog(strProcessNm & ".Get.MESSAGE : " & ex.Message.ToString, False, True, True)
 
             End Try
 
@@ -930,8 +930,8 @@ Exit_Path:
                 objWriterS.Close()
 
             Catch ex As Exception
-                Call PutLog(strSec & ".Save.でエラーがありました.", False, True, True)
-                Call PutLog(strSec & ".Save.MESSAGE : " & ex.Message.ToString, False, True, True)
+                Call PutLog(strProcessNm & ".Save.でエラーがありました.", False, True, True)
+                Call PutLog(strProcessNm & ".Save.MESSAGE : " & ex.Message.ToString, False, True, True)
 
             End Try
 
@@ -1344,10 +1344,10 @@ Exit_Path:
     ''' Values written to stat_flg and install_service_flg. STOP and NO_SERVICE are both 0, but they
     ''' go to different columns.
     ''' </summary>
-    Private pINT_STOP As Integer = 0
-    Private pINT_RUNNING As Integer = 1
-    Private pINT_NO_SERVICE As Integer = 0
-    Private pINT_OK_SERVICE As Integer = 1
+    Private mINT_STOP As Integer = 0
+    Private mINT_RUNNING As Integer = 1
+    Private mINT_NO_SERVICE As Integer = 0
+    Private mINT_OK_SERVICE As Integer = 1
 
     ''' <summary>
     ''' Lists fixed drives only, with sizes in GiB and percent used. Drive C uses the C limits, and
@@ -1359,11 +1359,11 @@ Exit_Path:
         Dim drivesAR() As DriveInfo = DriveInfo.GetDrives()
 
         Dim strDrive As String = ""
-        Dim sgnDriveG As Long = 0
-        Dim sgnFreeG As Long = 0
+        Dim lngMaxByte As Long = 0
+        Dim lngFreeByte As Long = 0
 
-        Dim intLimitG As Integer = 0
-        Dim intPar As Integer = 0
+        Dim intLimitGB As Integer = 0
+        Dim intLimitPar As Integer = 0
         Dim bolUseDrive As Boolean = False
         Dim intDisk As Integer = -1
 
@@ -1392,17 +1392,17 @@ Exit_Path:
                     Case DriveType.Fixed
                         'IFカード SDカードは挙動がおかしいので使わないことにした
                         If strDrive = "C" Then
-                            sgnDriveG = drv2.TotalSize                       'GB表示だと小数点以下が切り捨てられる
-                            sgnFreeG = drv2.AvailableFreeSpace               'GB表示だと小数点以下が切り捨てられる
-                            intPar = infSetting.int10_DiskCPar
-                            intLimitG = infSetting.int12_DiskC_LIMIT_GB
+                            lngMaxByte = drv2.TotalSize                       'GB表示だと小数点以下が切り捨てられる
+                            lngFreeByte = drv2.AvailableFreeSpace               'GB表示だと小数点以下が切り捨てられる
+                            intLimitPar = infSetting.int10_DiskCPar
+                            intLimitGB = infSetting.int12_DiskC_LIMIT_GB
                             bolUseDrive = True
                         Else
                             Try
-                                sgnDriveG = drv2.TotalSize                       'GB表示だと小数点以下が切り捨てられる
-                                sgnFreeG = drv2.AvailableFreeSpace               'GB表示だと小数点以下が切り捨てられる
-                                intPar = infSetting.int11_DiskOtherPar
-                                intLimitG = infSetting.int13_DiskOther_LIMIT_GB
+                                lngMaxByte = drv2.TotalSize                       'GB表示だと小数点以下が切り捨てられる
+                                lngFreeByte = drv2.AvailableFreeSpace               'GB表示だと小数点以下が切り捨てられる
+                                intLimitPar = infSetting.int11_DiskOtherPar
+                                intLimitGB = infSetting.int13_DiskOther_LIMIT_GB
                                 bolUseDrive = True
 
                             Catch ex As Exception
@@ -1419,12 +1419,12 @@ Exit_Path:
                         rInf(intDisk).datSearch = datSearch
                         rInf(intDisk).strDriveNm = strDrive
                         ' Bytes to GiB: 536,870,912,000 bytes give 500.
-                        rInf(intDisk).sgnDriveMaxGB = sgnDriveG / (1024 * 1024 * 1024)
-                        rInf(intDisk).sgnDriveFreeGB = sgnFreeG / (1024 * 1024 * 1024)
+                        rInf(intDisk).sgnDriveMaxGB = lngMaxByte / (1024 * 1024 * 1024)
+                        rInf(intDisk).sgnDriveFreeGB = lngFreeByte / (1024 * 1024 * 1024)
                         ' Percent used: 500 GiB total with 100 free gives 80.
-                        rInf(intDisk).sgnDrivePar = 100 - ((sgnFreeG / sgnDriveG) * 100)
-                        rInf(intDisk).intThresholdOverDriveGBNum = intLimitG
-                        rInf(intDisk).intThresholdOverDriveParNum = intPar
+                        rInf(intDisk).sgnDrivePar = 100 - ((lngFreeByte / lngMaxByte) * 100)
+                        rInf(intDisk).intThresholdOverDriveGBNum = intLimitGB
+                        rInf(intDisk).intThresholdOverDriveParNum = intLimitPar
 
                         ' The GB flag is set when free space is below the limit. A limit of 40
                         ' with 35.2 GiB free sets it.
@@ -1450,7 +1450,7 @@ Exit_Path:
                 End Select
             Next drv2
 
-        Catch EXP As Exception
+        Catch ex As Exception
 
         End Try
     End Sub
@@ -1470,7 +1470,7 @@ Exit_Path:
         Dim intServiceCount As Integer = 0
         Dim lngSysUpTime As Long = GetSyetemUpTimeMinute()
 
-        Dim strIRServiceName() As String = Nothing
+        Dim strList_Service() As String = Nothing
         Dim bolServiceChkFound() As Boolean = Nothing
 
         ' Nothing is recorded within 5 minutes of OS start. GetSyetemUpTimeMinute also returns 0
@@ -1482,21 +1482,21 @@ Exit_Path:
             Exit Sub
         End If
 
-        Call pGetSaveServiceList(True, strIRServiceName)
+        Call pGetSaveServiceList(True, strList_Service)
 
         ' An empty first entry means the list file is missing or holds no names.
-        If strIRServiceName(0).Length = 0 Then
+        If strList_Service(0).Length = 0 Then
             'サービスの登録無し
             Exit Sub
         End If
-        intServiceCount = strIRServiceName.Length
+        intServiceCount = strList_Service.Length
 
         ' Sized one larger than the name count; only slots 0 to intServiceCount - 1 are used.
         ReDim bolServiceChkFound(intServiceCount)
 
         '小文字へ変更
         For intLoop = 0 To intServiceCount - 1
-            strIRServiceName(intLoop) = strIRServiceName(intLoop).ToLower
+            strList_Service(intLoop) = strList_Service(intLoop).ToLower
             bolServiceChkFound(intLoop) = False
         Next intLoop
 
@@ -1511,7 +1511,7 @@ Exit_Path:
                 strDispName = service.DisplayName.ToLower
 
                 For intLoop = 0 To intServiceCount - 1
-                    If strIRServiceName(intLoop) = strDispName Then
+                    If strList_Service(intLoop) = strDispName Then
                         '見つかった場合'該当サービスは存在している
                         bolServiceChkFound(intLoop) = True
                         bolFind = True
@@ -1532,11 +1532,11 @@ Exit_Path:
                         .strServiceName = strDispName
 
                         If service.Status = System.ServiceProcess.ServiceControllerStatus.Running Then
-                            .intStatflg = pINT_RUNNING
+                            .intStatflg = mINT_RUNNING
                         Else
-                            .intStatflg = pINT_STOP
+                            .intStatflg = mINT_STOP
                         End If
-                        .intInstallflg = pINT_OK_SERVICE
+                        .intInstallflg = mINT_OK_SERVICE
                     End With
                 End If
 
@@ -1553,10 +1553,10 @@ Exit_Path:
                     With rService(intRecS)
                         .strComputerName = infSetting.strComputerName
                         .datSearch = infSetting.datSearch
-                        .strServiceName = strIRServiceName(intLoop)
+                        .strServiceName = strList_Service(intLoop)
 
-                        .intStatflg = pINT_STOP
-                        .intInstallflg = pINT_NO_SERVICE
+                        .intStatflg = mINT_STOP
+                        .intInstallflg = mINT_NO_SERVICE
                     End With
                 End If
             Next intLoop
@@ -1599,11 +1599,11 @@ Exit_Path:
     Private Function MDBPutDataInfoPC(infPC As pinfRecPCData) As eRetCode
         Dim rRet As eRetCode = eRetCode.failed
         Dim strSQL As String = ""
-        Dim mMDBCmd As New System.Data.OleDb.OleDbCommand
+        Dim dbCmd As New System.Data.OleDb.OleDbCommand
 
         Try
 
-            mMDBCmd.Connection = mMDBConn
+            dbCmd.Connection = mMDBConn
 
             strSQL = " InSert Into 監視データ基本 ( "
 
@@ -1693,8 +1693,8 @@ Exit_Path:
 
             strSQL = strSQL & " ) "
 
-            mMDBCmd.CommandText = strSQL
-            mMDBCmd.ExecuteNonQuery()
+            dbCmd.CommandText = strSQL
+            dbCmd.ExecuteNonQuery()
 
             rRet = eRetCode.ok
 
@@ -1704,7 +1704,7 @@ Exit_Path:
             Call PutLog("MDBPutDataInfoPC.MESSAGE : " & ex.Message.ToString, False, True, True)
 
         Finally
-            mMDBCmd.Dispose()
+            dbCmd.Dispose()
         End Try
 
         MDBPutDataInfoPC = rRet
@@ -1714,12 +1714,12 @@ Exit_Path:
     Private Function MDBPutDataInfoDisk(infDisk() As minfRecDiskData) As eRetCode
         Dim rRet As eRetCode = eRetCode.failed
         Dim strSQL As String = ""
-        Dim mMDBCmd As New System.Data.OleDb.OleDbCommand
+        Dim dbCmd As New System.Data.OleDb.OleDbCommand
         Dim i As Integer = 0
 
         Try
 
-            mMDBCmd.Connection = mMDBConn
+            dbCmd.Connection = mMDBConn
 
             For i = 0 To infDisk.Length - 1
                 strSQL = " InSert Into 監視データディスク ( "
@@ -1752,8 +1752,8 @@ Exit_Path:
 
                 strSQL = strSQL & " ) "
 
-                mMDBCmd.CommandText = strSQL
-                mMDBCmd.ExecuteNonQuery()
+                dbCmd.CommandText = strSQL
+                dbCmd.ExecuteNonQuery()
 
             Next
 
@@ -1764,7 +1764,7 @@ Exit_Path:
             Call PutLog("MDBPutDataInfoDisk.MESSAGE : " & ex.Message.ToString, False, True, True)
 
         Finally
-            mMDBCmd.Dispose()
+            dbCmd.Dispose()
         End Try
 
         MDBPutDataInfoDisk = rRet
@@ -1774,7 +1774,7 @@ Exit_Path:
     Private Function MDBPutDataInfoService(infService() As minfRecService) As eRetCode
         Dim rRet As eRetCode = eRetCode.failed
         Dim strSQL As String = ""
-        Dim mMDBCmd As New System.Data.OleDb.OleDbCommand
+        Dim dbCmd As New System.Data.OleDb.OleDbCommand
         Dim i As Integer = 0
         Dim intCnt As Integer = 0
 
@@ -1790,7 +1790,7 @@ Exit_Path:
         Else
             Try
 
-                mMDBCmd.Connection = mMDBConn
+                dbCmd.Connection = mMDBConn
 
                 For i = 0 To intCnt - 1
                     strSQL = " InSert Into 監視データサービス ( "
@@ -1812,8 +1812,8 @@ Exit_Path:
 
                     strSQL = strSQL & " ) "
 
-                    mMDBCmd.CommandText = strSQL
-                    mMDBCmd.ExecuteNonQuery()
+                    dbCmd.CommandText = strSQL
+                    dbCmd.ExecuteNonQuery()
 
                 Next
 
@@ -1824,7 +1824,7 @@ Exit_Path:
                 Call PutLog("MDBPutDataInfoService.MESSAGE : " & ex.Message.ToString, False, True, True)
 
             Finally
-                mMDBCmd.Dispose()
+                dbCmd.Dispose()
             End Try
         End If
 
@@ -1834,43 +1834,43 @@ Exit_Path:
 
     Private Sub MDBCheckThresholdOver(infSetting As pinfSetting)
         Dim strSQL As String = ""
-        Dim mMDBCmd As New System.Data.OleDb.OleDbCommand
+        Dim dbCmd As New System.Data.OleDb.OleDbCommand
         Dim datReader As System.Data.OleDb.OleDbDataReader = Nothing
         Dim strMsg As String = ""
         Dim i As Integer = 0
         Dim rInfRecPC As pinfRecPCData = Nothing
-        Dim rInfSendMail As pinfRecPCData = Nothing
+        Dim infDataRecInsert As pinfRecPCData = Nothing
         ' Start of the look-back window, one sampling interval before this run's time. With 30
         ' minutes and a run at 10:00:00 it is 09:30:00. Every query below reads only rows at or
         ' after this time.
-        Dim datS As DateTime = DateAdd(DateInterval.Minute, infSetting.int00_TimeInterValMinute * -1, infSetting.datSearch)
+        Dim dategetOldData As DateTime = DateAdd(DateInterval.Minute, infSetting.int00_TimeInterValMinute * -1, infSetting.datSearch)
         ' Start of the mail suppression window. With 12 hours and a run at 10:00:00 it is 22:00:00
         ' the day before. It is moved one more minute back further down, to 21:59:00. A successful
         ' mail with the same subject sent at or after that time blocks a new one.
-        Dim datSM As DateTime = DateAdd(DateInterval.Hour, infSetting.int50_TimeIntervalSendHour * -1, infSetting.datSearch)
+        Dim datSendMailFrom As DateTime = DateAdd(DateInterval.Hour, infSetting.int50_TimeIntervalSendHour * -1, infSetting.datSearch)
 
         ' Number of consecutive over-limit rows needed to raise an alert. With a value of 0 or
         ' less, every loop below exits before judging any row. The counters then stay 0 and each
         ' ">= intErrCount" test passes.
         Dim intErrCount As Integer = infSetting.int01_Send_Err_Count
         Dim intCount As Integer = 0
-        Dim I_disk As Integer = -1
-        Dim I_service As Integer = -1
-        Dim I_pc As Integer = 0
+        Dim intRecNo As Integer = -1
+        Dim intRecNoService As Integer = -1
+        Dim intThresholdOverNumOn As Integer = 0
 
         Dim strSubject As String = ""
         Dim strMailBody As String = ""
-        Dim DRIVE_NAME() As String = Nothing
-        Dim I_DRIVE As Integer = -1
-        Dim STR_SERVICE_NAME() As String = Nothing
-        Dim I_SERVICE_NAME As Integer = -1
+        Dim strDisk() As String = Nothing
+        Dim intRecNoDisk As Integer = -1
+        Dim strService() As String = Nothing
+        Dim intRecNoServiceName As Integer = -1
 
-        Dim __D0g As Integer = 0
-        Dim __D0par As Integer = 0
-        Dim __Dm As Integer = 0
-        Dim __DUpar As Integer = 0
-        Dim __S1 As Integer = 0
-        Dim __SU1 As Integer = 0
+        Dim intRecNoDiskGBCount As Integer = 0
+        Dim intRecNoDiskParCount As Integer = 0
+        Dim intRecNoDiskGBThresholdOver As Integer = 0
+        Dim intRecNoDiskParThresholdOver As Integer = 0
+        Dim intRecNoServiceCount As Integer = 0
+        Dim intRecNoServiceThresholdOver As Integer = 0
 
         Dim strDriveOverRank1 As String = ""
         Dim strDriveOverParRank1 As String = ""
@@ -1885,7 +1885,7 @@ Exit_Path:
 
         ' This run's time as text, to the second. Rows whose search_date formats to exactly this
         ' string are the readings from this run.
-        Dim strCheckYMD As String = pIn2String(infSetting.datSearch, False, mFORMAT_YMDHMS, False)
+        Dim strTargetDataDB As String = pIn2String(infSetting.datSearch, False, mFORMAT_YMDHMS, False)
 
         rInfRecPC.int02ThresholdOverCPUNum = 0
         rInfRecPC.int03ThresholdOverMemoryNum = 0
@@ -1905,16 +1905,16 @@ Exit_Path:
         rInfRecPC.strDiskIO = "-"
         rInfRecPC.strSerive = "-"
 
-        ReDim DRIVE_NAME(0)
-        ReDim STR_SERVICE_NAME(0)
+        ReDim strDisk(0)
+        ReDim strService(0)
 
         '申請起動短縮時間
-        datSM = DateAdd(DateInterval.Minute, -1, datSM)
+        datSendMailFrom = DateAdd(DateInterval.Minute, -1, datSendMailFrom)
 
 
         Try
 
-            mMDBCmd.Connection = mMDBConn
+            dbCmd.Connection = mMDBConn
             '=================================================
             '機器情報(共通情報)
             '=================================================
@@ -1924,13 +1924,13 @@ Exit_Path:
             strSQL = strSQL & " FROM 監視データ基本"
             strSQL = strSQL & " WHERE computer_name  = '" & Replace(infSetting.strComputerName, "'", "''") & "' "
 
-            strSQL = strSQL & " AND   search_date   >= #" & Format(datS, mFORMAT_YMDHMS) & "# "
+            strSQL = strSQL & " AND   search_date   >= #" & Format(dategetOldData, mFORMAT_YMDHMS) & "# "
             ' Newest first, so this run's own row, inserted by AnalyzeAll, is judged before older
             ' ones.
             strSQL = strSQL & " ORDER BY search_date DESC"
-            mMDBCmd.CommandText = strSQL
+            dbCmd.CommandText = strSQL
 
-            datReader = mMDBCmd.ExecuteReader()
+            datReader = dbCmd.ExecuteReader()
             If datReader.HasRows = False Then
             Else
                 Do While datReader.Read()
@@ -2014,12 +2014,12 @@ Exit_Path:
                     End If
 
                     ' The first (newest) row supplies the readings for the CSV logs. Its datSearch
-                    ' is set to datS, the window start.
+                    ' is set to dategetOldData, the window start.
                     If intCount = 1 Then
-                        rInfSendMail = rInfRecPC
-                        With rInfSendMail
+                        infDataRecInsert = rInfRecPC
+                        With infDataRecInsert
                             .strComputerName = pGetComputerName()
-                            .datSearch = datS
+                            .datSearch = dategetOldData
 
                             .sgnMemoryMax = pIn2Number(datReader("memory_max"))
                             .sgnMemoryFree = pIn2Number(datReader("memory_free"))
@@ -2062,29 +2062,29 @@ Exit_Path:
             strSQL = strSQL & " FROM 監視データディスク"
             strSQL = strSQL & " WHERE computer_name  = '" & Replace(infSetting.strComputerName, "'", "''") & "' "
 
-            strSQL = strSQL & " AND   search_date   >= #" & Format(datS, mFORMAT_YMDHMS) & "# "
+            strSQL = strSQL & " AND   search_date   >= #" & Format(dategetOldData, mFORMAT_YMDHMS) & "# "
             strSQL = strSQL & " GROUP BY drive_name"
-            mMDBCmd.CommandText = strSQL
+            dbCmd.CommandText = strSQL
 
-            datReader = mMDBCmd.ExecuteReader()
+            datReader = dbCmd.ExecuteReader()
             If datReader.HasRows = False Then
             Else
                 Do While datReader.Read()
 
-                    I_DRIVE = I_DRIVE + 1
-                    ReDim Preserve DRIVE_NAME(I_DRIVE)
-                    DRIVE_NAME(I_DRIVE) = pIn2String(datReader("drive_name"), False, "", False)
+                    intRecNoDisk = intRecNoDisk + 1
+                    ReDim Preserve strDisk(intRecNoDisk)
+                    strDisk(intRecNoDisk) = pIn2String(datReader("drive_name"), False, "", False)
 
                 Loop
             End If
 
             datReader.Close()
 
-            For i = 0 To I_DRIVE
+            For i = 0 To intRecNoDisk
 
                 intCount = 0
-                __D0g = 0
-                __D0par = 0
+                intRecNoDiskGBCount = 0
+                intRecNoDiskParCount = 0
                 strDriveOverRank1 = ""
                 strDriveOverParRank1 = ""
 
@@ -2093,12 +2093,12 @@ Exit_Path:
                 strSQL = strSQL & " FROM 監視データディスク"
                 strSQL = strSQL & " WHERE computer_name  = '" & Replace(infSetting.strComputerName, "'", "''") & "' "
 
-                strSQL = strSQL & " AND   search_date   >= #" & Format(datS, mFORMAT_YMDHMS) & "# "
-                strSQL = strSQL & " AND   drive_name     = '" & Replace(DRIVE_NAME(i), "'", "''") & "' "
+                strSQL = strSQL & " AND   search_date   >= #" & Format(dategetOldData, mFORMAT_YMDHMS) & "# "
+                strSQL = strSQL & " AND   drive_name     = '" & Replace(strDisk(i), "'", "''") & "' "
                 strSQL = strSQL & " order by search_date desc "
-                mMDBCmd.CommandText = strSQL
+                dbCmd.CommandText = strSQL
 
-                datReader = mMDBCmd.ExecuteReader()
+                datReader = dbCmd.ExecuteReader()
                 If datReader.HasRows = False Then
                 Else
                     Do While datReader.Read()
@@ -2109,22 +2109,22 @@ Exit_Path:
                             Exit Do
                         End If
                         If pIn2Number(datReader("ThresholdOverDriveGBflg")) = 0 Then
-                            __D0g = 0
+                            intRecNoDiskGBCount = 0
                         Else
-                            __D0g = __D0g + 1
+                            intRecNoDiskGBCount = intRecNoDiskGBCount + 1
 
                             If strDriveOverRank1.Length = 0 Then
-                                strDriveOverRank1 = "Drive( " & DRIVE_NAME(i) & " ) GB : " & pIn2String(datReader("disk_free"), False, mFORMAT_NUM2, False) & " - " & pIn2String(datReader("ThresholdOverDriveGBnum"), False, mFORMAT_NUM2, False) & "(閾値)"
+                                strDriveOverRank1 = "Drive( " & strDisk(i) & " ) GB : " & pIn2String(datReader("disk_free"), False, mFORMAT_NUM2, False) & " - " & pIn2String(datReader("ThresholdOverDriveGBnum"), False, mFORMAT_NUM2, False) & "(閾値)"
                             End If
 
                         End If
 
                         If pIn2Number(datReader("ThresholdOverDriveParflg")) = 0 Then
-                            __D0par = 0
+                            intRecNoDiskParCount = 0
                         Else
-                            __D0par = __D0par + 1
+                            intRecNoDiskParCount = intRecNoDiskParCount + 1
                             If strDriveOverParRank1.Length = 0 Then
-                                strDriveOverParRank1 = "Drive( " & DRIVE_NAME(i) & " ) %  : " & pIn2String(datReader("disk_par"), False, mFORMAT_NUM2, False) & " - " & pIn2String(datReader("ThresholdOverDriveParnum"), False, mFORMAT_NUM2, False) & "(閾値)"
+                                strDriveOverParRank1 = "Drive( " & strDisk(i) & " ) %  : " & pIn2String(datReader("disk_par"), False, mFORMAT_NUM2, False) & " - " & pIn2String(datReader("ThresholdOverDriveParnum"), False, mFORMAT_NUM2, False) & "(閾値)"
                                 strDriveOverParRank1 = strDriveOverParRank1 & "  DISK FREE(GB) " & pIn2String(datReader("disk_free"), False, mFORMAT_NUM2, False)
                                 strDriveOverParRank1 = strDriveOverParRank1 & "  DISK MAX (GB) " & pIn2String(datReader("disk_max"), False, mFORMAT_NUM2, False)
 
@@ -2132,18 +2132,18 @@ Exit_Path:
 
                         End If
 
-                        ' Only this run's row for the drive is copied into rInfSendMail.infDisk,
+                        ' Only this run's row for the drive is copied into infDataRecInsert.infDisk,
                         ' so the disk CSV gets one line per drive. Because the rows are sorted
                         ' newest first, it is always among the judged rows.
-                        If pIn2String(datReader("search_date"), False, mFORMAT_YMDHMS, False) = strCheckYMD Then
+                        If pIn2String(datReader("search_date"), False, mFORMAT_YMDHMS, False) = strTargetDataDB Then
 
-                            I_disk = I_disk + 1
-                            ReDim Preserve rInfSendMail.infDisk(I_disk)
-                            With rInfSendMail.infDisk(I_disk)
+                            intRecNo = intRecNo + 1
+                            ReDim Preserve infDataRecInsert.infDisk(intRecNo)
+                            With infDataRecInsert.infDisk(intRecNo)
                                 .strComputerName = pGetComputerName()
-                                .datSearch = datS
+                                .datSearch = dategetOldData
 
-                                .strDriveNm = DRIVE_NAME(i)
+                                .strDriveNm = strDisk(i)
                                 .sgnDriveMaxGB = pIn2Number(datReader("disk_max"))
                                 .sgnDriveFreeGB = pIn2Number(datReader("disk_free"))
                                 .sgnDrivePar = pIn2Number(datReader("disk_par"))
@@ -2157,15 +2157,16 @@ Exit_Path:
                 End If
 
                 datReader.Close()
-                ' A drive joins the Disk(GB) alert when its counter reaches intErrCount. __Dm
-                ' counts such drives, and their texts are gathered in strDriveOverRank2.
-                If __D0g >= intErrCount Then
-                    __Dm = __Dm + 1
+                ' A drive joins the Disk(GB) alert when its counter reaches intErrCount.
+                ' intRecNoDiskGBThresholdOver counts such drives, and their texts are gathered in
+                ' strDriveOverRank2.
+                If intRecNoDiskGBCount >= intErrCount Then
+                    intRecNoDiskGBThresholdOver = intRecNoDiskGBThresholdOver + 1
                     pAddString(strDriveOverRank1, strDriveOverRank2, False, True)
                 End If
 
-                If __D0par >= intErrCount Then
-                    __DUpar = __DUpar + 1
+                If intRecNoDiskParCount >= intErrCount Then
+                    intRecNoDiskParThresholdOver = intRecNoDiskParThresholdOver + 1
                     pAddString(strDriveOverParRank1, strDriveOverParRank2, False, True)
                 End If
 
@@ -2179,28 +2180,28 @@ Exit_Path:
             strSQL = strSQL & " FROM 監視データサービス"
             strSQL = strSQL & " WHERE computer_name  = '" & Replace(infSetting.strComputerName, "'", "''") & "' "
 
-            strSQL = strSQL & " AND   search_date   >= #" & Format(datS, mFORMAT_YMDHMS) & "# "
+            strSQL = strSQL & " AND   search_date   >= #" & Format(dategetOldData, mFORMAT_YMDHMS) & "# "
             strSQL = strSQL & " GROUP BY service_name"
-            mMDBCmd.CommandText = strSQL
+            dbCmd.CommandText = strSQL
 
-            datReader = mMDBCmd.ExecuteReader()
+            datReader = dbCmd.ExecuteReader()
             If datReader.HasRows = False Then
             Else
                 Do While datReader.Read()
 
-                    I_SERVICE_NAME = I_SERVICE_NAME + 1
-                    ReDim Preserve STR_SERVICE_NAME(I_SERVICE_NAME)
-                    STR_SERVICE_NAME(I_SERVICE_NAME) = pIn2String(datReader("service_name"), False, "", False)
+                    intRecNoServiceName = intRecNoServiceName + 1
+                    ReDim Preserve strService(intRecNoServiceName)
+                    strService(intRecNoServiceName) = pIn2String(datReader("service_name"), False, "", False)
 
                 Loop
             End If
 
             datReader.Close()
 
-            ' Each service starts with __S1 at 0 and an empty text.
-            For i = 0 To I_SERVICE_NAME
+            ' Each service starts with intRecNoServiceCount at 0 and an empty text.
+            For i = 0 To intRecNoServiceName
                 intCount = 0
-                __S1 = 0
+                intRecNoServiceCount = 0
                 strServiceStopRank1 = ""
 
                 strSQL = "Select "
@@ -2208,12 +2209,12 @@ Exit_Path:
                 strSQL = strSQL & " FROM 監視データサービス"
                 strSQL = strSQL & " WHERE computer_name  = '" & Replace(infSetting.strComputerName, "'", "''") & "' "
 
-                strSQL = strSQL & " AND   search_date   >= #" & Format(datS, mFORMAT_YMDHMS) & "# "
-                strSQL = strSQL & " AND   service_name   = '" & Replace(STR_SERVICE_NAME(i), "'", "''") & "' "
+                strSQL = strSQL & " AND   search_date   >= #" & Format(dategetOldData, mFORMAT_YMDHMS) & "# "
+                strSQL = strSQL & " AND   service_name   = '" & Replace(strService(i), "'", "''") & "' "
                 strSQL = strSQL & " order by search_date desc"
-                mMDBCmd.CommandText = strSQL
+                dbCmd.CommandText = strSQL
 
-                datReader = mMDBCmd.ExecuteReader()
+                datReader = dbCmd.ExecuteReader()
                 If datReader.HasRows = False Then
                 Else
                     Do While datReader.Read()
@@ -2226,29 +2227,29 @@ Exit_Path:
 
                         ' Any stat_flg other than running (1) counts as stopped. This includes the
                         ' rows written for listed services that are not installed.
-                        If pIn2Number(datReader("stat_flg")) = pINT_RUNNING Then
+                        If pIn2Number(datReader("stat_flg")) = mINT_RUNNING Then
 
-                            __S1 = 0
+                            intRecNoServiceCount = 0
 
                         Else
 
-                            __S1 = __S1 + 1
+                            intRecNoServiceCount = intRecNoServiceCount + 1
 
                             If strServiceStopRank1.Length = 0 Then
-                                strServiceStopRank1 = "Service Name STOP : " & STR_SERVICE_NAME(i)
+                                strServiceStopRank1 = "Service Name STOP : " & strService(i)
                             End If
 
                         End If
 
-                        If pIn2String(datReader("search_date"), False, mFORMAT_YMDHMS, False) = strCheckYMD Then
+                        If pIn2String(datReader("search_date"), False, mFORMAT_YMDHMS, False) = strTargetDataDB Then
 
-                            I_service = I_service + 1
-                            ReDim Preserve rInfSendMail.infService(I_service)
-                            With rInfSendMail.infService(I_service)
+                            intRecNoService = intRecNoService + 1
+                            ReDim Preserve infDataRecInsert.infService(intRecNoService)
+                            With infDataRecInsert.infService(intRecNoService)
                                 .strComputerName = pGetComputerName()
-                                .datSearch = datS
+                                .datSearch = dategetOldData
 
-                                .strServiceName = STR_SERVICE_NAME(i)
+                                .strServiceName = strService(i)
                                 .intStatflg = pIn2Number(datReader("stat_flg"))
                                 .intInstallflg = pIn2Number(datReader("install_service_flg"))
                             End With
@@ -2257,8 +2258,8 @@ Exit_Path:
                     Loop
                 End If
 
-                If __S1 >= intErrCount Then
-                    __SU1 = __SU1 + 1
+                If intRecNoServiceCount >= intErrCount Then
+                    intRecNoServiceThresholdOver = intRecNoServiceThresholdOver + 1
 
                     pAddString(strServiceStopRank1, strServiceStopRank2, False, True)
 
@@ -2276,7 +2277,7 @@ Exit_Path:
             If rInfRecPC.int02ThresholdOverCPUNum >= intErrCount Then
                 pAddStringSeparator("CPU(%)", " / ", strSubject)
                 pAddString(rInfRecPC.strCPU, strMailBody, False, True)
-                I_pc = I_pc + 1
+                intThresholdOverNumOn = intThresholdOverNumOn + 1
             Else
                 'IgnorCPU
             End If
@@ -2284,7 +2285,7 @@ Exit_Path:
             If rInfRecPC.int03ThresholdOverMemoryNum >= intErrCount Then
                 pAddStringSeparator("MEMORY(%)", " / ", strSubject)
                 pAddString(rInfRecPC.strMemory, strMailBody, False, True)
-                I_pc = I_pc + 1
+                intThresholdOverNumOn = intThresholdOverNumOn + 1
             Else
                 'Ignore Memory
             End If
@@ -2292,7 +2293,7 @@ Exit_Path:
             If rInfRecPC.int04ThresholdOverNWSendNum >= intErrCount Then
                 pAddStringSeparator("NW.Send(%)", " / ", strSubject)
                 pAddString(rInfRecPC.strNWSend, strMailBody, False, True)
-                I_pc = I_pc + 1
+                intThresholdOverNumOn = intThresholdOverNumOn + 1
             Else
                 'Ignore NW send
             End If
@@ -2300,7 +2301,7 @@ Exit_Path:
             If rInfRecPC.int05ThresholdOverNWReceivedNum >= intErrCount Then
                 pAddStringSeparator("NW.Receive(%)", " / ", strSubject)
                 pAddString(rInfRecPC.strNWReceived, strMailBody, False, True)
-                I_pc = I_pc + 1
+                intThresholdOverNumOn = intThresholdOverNumOn + 1
             Else
                 'Ignore NW Receive
             End If
@@ -2308,33 +2309,33 @@ Exit_Path:
             If rInfRecPC.int06ThresholdOverDiskIONum >= intErrCount Then
                 pAddStringSeparator("Disk I/O(%)", " / ", strSubject)
                 pAddString(rInfRecPC.strDiskIO, strMailBody, False, True)
-                I_pc = I_pc + 1
+                intThresholdOverNumOn = intThresholdOverNumOn + 1
             Else
                 'Ignore Disk IO
             End If
 
-            If __Dm > 0 Then
+            If intRecNoDiskGBThresholdOver > 0 Then
                 pAddStringSeparator("Disk(GB)", " / ", strSubject)
                 pAddString(strDriveOverRank2, strMailBody, False, True)
-                I_pc = I_pc + 1
+                intThresholdOverNumOn = intThresholdOverNumOn + 1
             End If
-            If __DUpar > 0 Then
+            If intRecNoDiskParThresholdOver > 0 Then
                 pAddStringSeparator("Disk(%)", " / ", strSubject)
                 pAddString(strDriveOverParRank2, strMailBody, False, True)
-                I_pc = I_pc + 1
+                intThresholdOverNumOn = intThresholdOverNumOn + 1
             Else
             End If
-            If __SU1 > 0 Then
+            If intRecNoServiceThresholdOver > 0 Then
                 pAddStringSeparator("ServiceStop", " / ", strSubject)
                 pAddString(strServiceStopRank2, strMailBody, False, True)
-                I_pc = I_pc + 1
+                intThresholdOverNumOn = intThresholdOverNumOn + 1
 
             Else
             End If
 
 
             ' No category alerted, so no mail is sent and no 送信履歴 row is written.
-            If I_pc = 0 Then
+            If intThresholdOverNumOn = 0 Then
                 GoTo NO_SEND_MAIL
             End If
             '==============================
@@ -2344,14 +2345,14 @@ Exit_Path:
             strSQL = strSQL & " send_date,subject"
             strSQL = strSQL & " FROM 送信履歴 "
             strSQL = strSQL & " WHERE computer_name = '" & Replace(infSetting.strComputerName, "'", "''") & "' "
-            strSQL = strSQL & " AND   send_date    >= #" & Format(datSM, mFORMAT_YMDHMS) & "# "
+            strSQL = strSQL & " AND   send_date    >= #" & Format(datSendMailFrom, mFORMAT_YMDHMS) & "# "
             strSQL = strSQL & " AND   subject       = '" & Replace(strSubject, "'", "''") & "' "
             ' Only successful sends suppress a repeat. A SEND_NG row does not, so a failed send is
             ' tried again on the next run that still alerts.
             strSQL = strSQL & " AND   送信状況      = '" & mMSG_SEND_OK & "' "
 
-            mMDBCmd.CommandText = strSQL
-            datReader = mMDBCmd.ExecuteReader()
+            dbCmd.CommandText = strSQL
+            datReader = dbCmd.ExecuteReader()
 
             If datReader.HasRows = False Then
                 bol申請 = True
@@ -2404,7 +2405,7 @@ Exit_Path:
 
             strSQL = strSQL & " ) Values ("
             strSQL = strSQL & "  '" & Replace(infSetting.strComputerName, "'", "''") & "'"
-            ' send_date is this run's sampling time, which later runs compare with datSM.
+            ' send_date is this run's sampling time, which later runs compare with datSendMailFrom.
             strSQL = strSQL & " ,'" & Format(infSetting.datSearch, mFORMAT_YMDHMS) & "'"
             strSQL = strSQL & " ,'" & Replace(strSubject, "'", "''") & "'"
             If pRetVal = eRetCode.failed Then
@@ -2424,8 +2425,8 @@ Exit_Path:
 
             strSQL = strSQL & " ) "
 
-            mMDBCmd.CommandText = strSQL
-            mMDBCmd.ExecuteNonQuery()
+            dbCmd.CommandText = strSQL
+            dbCmd.ExecuteNonQuery()
 
 
 NO_SEND_MAIL:
@@ -2436,15 +2437,15 @@ NO_SEND_MAIL:
             Call PutLog("MDBCheckThresholdOver.MESSAGE : " & ex.Message.ToString, False, True, True)
 
         Finally
-            mMDBCmd.Dispose()
+            dbCmd.Dispose()
         End Try
 
         ' These calls sit outside the Try, so the CSV logs are written even when the checks above
         ' threw. They store the file paths in infSetting, and CopyLogFileToShareFolder reads those
         ' paths, so the copy has to stay after them.
-        Call PutFileLogBase(rInfSendMail, infSetting)
-        Call PutFileLogDisk(rInfSendMail, infSetting)
-        Call PutFileLogService(rInfSendMail, infSetting)
+        Call PutFileLogBase(infDataRecInsert, infSetting)
+        Call PutFileLogDisk(infDataRecInsert, infSetting)
+        Call PutFileLogService(infDataRecInsert, infSetting)
 
         If infSetting.str22_ShareFolderSendLogFolder.Length = 0 Then
             '送信なし
@@ -2459,7 +2460,7 @@ NO_SEND_MAIL:
     ''' </summary>
     Private Function MDBCompress() As eRetCode
         Dim rRet As eRetCode = eRetCode.failed
-        Dim lngOldYMD As Long = pIn2Number(pIn2String(Now, False, "yyyyMMDD", False))
+        Dim lngMarkerYMD As Long = pIn2Number(pIn2String(Now, False, "yyyyMMDD", False))
         '現在のDATE
         Dim lngNowYMD As Long = pIn2Number(pIn2String(Now, False, "yyyyMMDD", False))
 
@@ -2468,9 +2469,9 @@ NO_SEND_MAIL:
         Dim strFileMDBWK As String = pAdd_PathFileNet(strFolderWK, mFILE_MDB)
         Dim infFile As pinfFile = pGetFileInfo(strFileMDBWK, False, True)
 
-        Call pGetSaveDeleteYMD(mFILE_GET, lngOldYMD, mFILE_YMD_COMPRESS_MDB)
+        Call pGetSaveDeleteYMD(mFILE_GET, lngMarkerYMD, mFILE_YMD_COMPRESS_MDB)
 
-        If lngOldYMD = lngNowYMD Then
+        If lngMarkerYMD = lngNowYMD Then
             'すでに更新済み
             Return eRetCode.ok
         End If
@@ -2506,11 +2507,11 @@ NO_SEND_MAIL:
         Dim intDeleteMonth As Integer = infSetting.int51_LogDeleteMonth
 
         '現在のDATE
-        Dim lngOldYMD As Long = pIn2Number(pIn2String(Now, False, "yyyyMMDD", False))
+        Dim lngMarkerYMD As Long = pIn2Number(pIn2String(Now, False, "yyyyMMDD", False))
         Dim lngNowYMD As Long = pIn2Number(pIn2String(Now, False, "yyyyMMDD", False))
 
         Dim strSQL As String = ""
-        Dim mMDBCmd As New System.Data.OleDb.OleDbCommand
+        Dim dbCmd As New System.Data.OleDb.OleDbCommand
         Dim i As Integer = 0
         Dim strTableNm As String = ""
         Dim STR_DEL_YMD As String = ""
@@ -2524,9 +2525,9 @@ NO_SEND_MAIL:
             intDeleteMonth = 36
         End If
 
-        Call pGetSaveDeleteYMD(mFILE_GET, lngOldYMD, mFILE_YMD_DEL_MDB_DATA)
+        Call pGetSaveDeleteYMD(mFILE_GET, lngMarkerYMD, mFILE_YMD_DEL_MDB_DATA)
 
-        If lngOldYMD = lngNowYMD Then
+        If lngMarkerYMD = lngNowYMD Then
             'すでに更新済み
             Return eRetCode.ok
         End If
@@ -2540,7 +2541,7 @@ NO_SEND_MAIL:
 
         Try
 
-            mMDBCmd.Connection = mMDBConn
+            dbCmd.Connection = mMDBConn
 
             ' Only the three sample tables are pruned, and the first empty case ends the loop.
             ' 送信履歴 keeps all of its rows.
@@ -2564,8 +2565,8 @@ NO_SEND_MAIL:
 
                 strSQL = strSQL & " WHERE search_date < #" & STR_DEL_YMD & "# "
 
-                mMDBCmd.CommandText = strSQL
-                mMDBCmd.ExecuteNonQuery()
+                dbCmd.CommandText = strSQL
+                dbCmd.ExecuteNonQuery()
 
             Next i
 
@@ -2913,10 +2914,10 @@ NO_SEND_MAIL:
     ''' </summary>
     Private Sub DelFileLogFolder(strPath As String, infSetting As pinfSetting)
         Dim intDeleteMonth As Integer = infSetting.int51_LogDeleteMonth
-        Dim lngFolderYM As Long = 0
-        Dim lngFolder As Long
+        Dim lngDeleteYM As Long = 0
+        Dim lngFolderYM As Long
         Dim strFolder() As String = Nothing
-        Dim strFile As String
+        Dim strFolderOnly As String
 
         Dim i As Integer = 0
 
@@ -2929,8 +2930,8 @@ NO_SEND_MAIL:
 
 
         'この月より後
-        lngFolderYM = pIn2Number(Format(DateAdd(DateInterval.Month, -intDeleteMonth, Now), "yyyyMM"))
-        Call PutLog("ログファイル削除 : " & lngFolderYM.ToString & " より以前", False, True, False)
+        lngDeleteYM = pIn2Number(Format(DateAdd(DateInterval.Month, -intDeleteMonth, Now), "yyyyMM"))
+        Call PutLog("ログファイル削除 : " & lngDeleteYM.ToString & " より以前", False, True, False)
 
         Try
 
@@ -2942,16 +2943,16 @@ NO_SEND_MAIL:
 
             For i = 0 To strFolder.Length - 1
 
-                strFile = pGetFilePathName2LastPathNameNet(strFolder(i))
+                strFolderOnly = pGetFilePathName2LastPathNameNet(strFolder(i))
 
-                lngFolder = pIn2Number(strFile)
+                lngFolderYM = pIn2Number(strFolderOnly)
 
-                If lngFolder = 0 Then
+                If lngFolderYM = 0 Then
                     '名前が変
                     Continue For
                 Else
                     '指定月より前であれば削除する
-                    If lngFolder < lngFolderYM Then
+                    If lngFolderYM < lngDeleteYM Then
                         Call pFolderDelete(strFolder(i))
                     End If
                 End If
@@ -3076,40 +3077,40 @@ NO_SEND_MAIL:
 
         Dim rRet As eRetCode = eRetCode.ok
 
-        Dim mSmtpClient As New System.Net.Mail.SmtpClient  'SmtpClient
-        Dim mMachineName As String = Environment.MachineName   'コンピュータ名取得
+        Dim smc As New System.Net.Mail.SmtpClient  'SmtpClient
+        Dim strComputerName As String = Environment.MachineName   'コンピュータ名取得
 
-        Dim mStrNewMailBodye As String = infMail.Body
+        Dim strBody As String = infMail.Body
 
         Call PutLog("SendMailSurveillance.メール送信中", False, True, False)
 
-        mStrNewMailBodye = mStrNewMailBodye & vbCrLf
-        mStrNewMailBodye = mStrNewMailBodye & vbCrLf & "--------------------------------------------------------"
-        mStrNewMailBodye = mStrNewMailBodye & vbCrLf & "送信コンピュータ:" & mMachineName
-        mStrNewMailBodye = mStrNewMailBodye & vbCrLf & "送信日時        :" & Format(Now, mFORMAT_YMDHMS)
-        mStrNewMailBodye = mStrNewMailBodye & vbCrLf & "Application     :" & pGetAppExeName()
-        mStrNewMailBodye = mStrNewMailBodye & vbCrLf & "Version         :" & pGetAppVersion(True)
-        mStrNewMailBodye = mStrNewMailBodye & vbCrLf & "--------------------------------------------------------"
-        mStrNewMailBodye = mStrNewMailBodye & vbCrLf
+        strBody = strBody & vbCrLf
+        strBody = strBody & vbCrLf & "--------------------------------------------------------"
+        strBody = strBody & vbCrLf & "送信コンピュータ:" & strComputerName
+        strBody = strBody & vbCrLf & "送信日時        :" & Format(Now, mFORMAT_YMDHMS)
+        strBody = strBody & vbCrLf & "Application     :" & pGetAppExeName()
+        strBody = strBody & vbCrLf & "Version         :" & pGetAppVersion(True)
+        strBody = strBody & vbCrLf & "--------------------------------------------------------"
+        strBody = strBody & vbCrLf
 
         Try
 
             ' Credentials are always set, even with an empty user and password. Mailto is passed
             ' as the recipients string, which SmtpClient accepts as a comma-separated list.
-            mSmtpClient.Host = infMail.Smtp
-            mSmtpClient.Credentials = New System.Net.NetworkCredential(infMail.SMTPUser, infMail.SMTPPass)
-            mSmtpClient.Timeout = intTimeOut
-            mSmtpClient.EnableSsl = infMail.bolSMTPSSL
+            smc.Host = infMail.Smtp
+            smc.Credentials = New System.Net.NetworkCredential(infMail.SMTPUser, infMail.SMTPPass)
+            smc.Timeout = intTimeOut
+            smc.EnableSsl = infMail.bolSMTPSSL
             ' Port 0 keeps the SmtpClient default port.
             If infMail.SMTPPort <> 0 Then
-                mSmtpClient.Port = infMail.SMTPPort
+                smc.Port = infMail.SMTPPort
             End If
 
             'メール送信
-            Call mSmtpClient.Send(infMail.Mailfrom, _
+            Call smc.Send(infMail.Mailfrom, _
                                   infMail.Mailto, _
                                   infMail.Subject, _
-                                  mStrNewMailBodye)
+                                  strBody)
 
         Catch ex As Exception
             rMsg = "メール送信に失敗しました." & vbCrLf & ex.Message & vbCrLf & "のエラーがありました."
@@ -3121,8 +3122,8 @@ NO_SEND_MAIL:
 
         End Try
 
-        mSmtpClient.Dispose()
-        mSmtpClient = Nothing
+        smc.Dispose()
+        smc = Nothing
 
         pSendMailSurveillance = rRet
     End Function
