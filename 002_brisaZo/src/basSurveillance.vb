@@ -985,16 +985,16 @@ Exit_Path:
         rinfPC.int12ThresholdOverDriveC_GBNum = infSetting.int12_DiskC_LIMIT_GB
         rinfPC.int13ThresholdOverDriveOther_GBNum = infSetting.int13_DiskOther_LIMIT_GB
 
-        rinfPC.int02ThresholdOverCPUflg = 0
-        rinfPC.int03ThresholdOverMemoryflg = 0
-        rinfPC.int04ThresholdOverNWSendflg = 0
-        rinfPC.int05ThresholdOverNWReceivedflg = 0
-        rinfPC.int06ThresholdOverDiskIOflg = 0
+        rinfPC.int02ThresholdOverCPUflg = mINT_UNDER
+        rinfPC.int03ThresholdOverMemoryflg = mINT_UNDER
+        rinfPC.int04ThresholdOverNWSendflg = mINT_UNDER
+        rinfPC.int05ThresholdOverNWReceivedflg = mINT_UNDER
+        rinfPC.int06ThresholdOverDiskIOflg = mINT_UNDER
 
-        rinfPC.int12ThresholdOverDriveC_GBflg = 0
-        rinfPC.int10ThresholdOverDriveC_Parflg = 0
-        rinfPC.int13ThresholdOverDriveOther_GBflg = 0
-        rinfPC.int11ThresholdOverDriveOther_Parflg = 0
+        rinfPC.int12ThresholdOverDriveC_GBflg = mINT_UNDER
+        rinfPC.int10ThresholdOverDriveC_Parflg = mINT_UNDER
+        rinfPC.int13ThresholdOverDriveOther_GBflg = mINT_UNDER
+        rinfPC.int11ThresholdOverDriveOther_Parflg = mINT_UNDER
 
         ReDim infDisk(0)
 
@@ -1016,7 +1016,7 @@ Exit_Path:
         ' The list from the first call is discarded. The values come from the second call, made
         ' 1.1 seconds later.
         listInfNetWork = pGetNetDataVolume()
-        pSleepDoEvents(1100 * 1)
+        pSleepDoEvents(1100)
         listInfNetWork = pGetNetDataVolume()
 
         '未使用のLANが入るので、MACアドレスが同じ=1つとしない。
@@ -1066,11 +1066,11 @@ Exit_Path:
                     rinfPC.int12ThresholdOverDriveC_GBflg = infDisk(i).intThresholdOverDriveGBflg
                     rinfPC.int10ThresholdOverDriveC_Parflg = infDisk(i).intThresholdOverDriveParflg
                 Case Else
-                    If infDisk(i).intThresholdOverDriveGBflg = 1 Then
+                    If infDisk(i).intThresholdOverDriveGBflg = mINT_OVER Then
                         rinfPC.int13ThresholdOverDriveOther_GBflg = infDisk(i).intThresholdOverDriveGBflg
                     Else
                     End If
-                    If infDisk(i).intThresholdOverDriveParflg = 1 Then
+                    If infDisk(i).intThresholdOverDriveParflg = mINT_OVER Then
                         rinfPC.int11ThresholdOverDriveOther_Parflg = infDisk(i).intThresholdOverDriveParflg
                     Else
                     End If
@@ -1092,11 +1092,11 @@ Exit_Path:
     ''' limit leaves it 0. This Sub never clears a flag, and AnalyzeAll starts them all at 0.
     ''' </summary>
     Private Sub CheckInfoPC(infSetting As pinfSetting, ByRef rinfPC As pinfRecPCData)
-        If rinfPC.sgnCPUPar > infSetting.int02_CPUPar Then rinfPC.int02ThresholdOverCPUflg = 1
-        If rinfPC.sgnMemoryPar > infSetting.int03_MemoryPar Then rinfPC.int03ThresholdOverMemoryflg = 1
-        If rinfPC.sgnNWSendPar > infSetting.int04_Network_SendPar Then rinfPC.int04ThresholdOverNWSendflg = 1
-        If rinfPC.sgnNWReceivedPar > infSetting.int05_Network_ReceivedPar Then rinfPC.int05ThresholdOverNWReceivedflg = 1
-        If rinfPC.sgnDiskIOPar > infSetting.int06_Disk_IOPar Then rinfPC.int06ThresholdOverDiskIOflg = 1
+        If rinfPC.sgnCPUPar > infSetting.int02_CPUPar Then rinfPC.int02ThresholdOverCPUflg = mINT_OVER
+        If rinfPC.sgnMemoryPar > infSetting.int03_MemoryPar Then rinfPC.int03ThresholdOverMemoryflg = mINT_OVER
+        If rinfPC.sgnNWSendPar > infSetting.int04_Network_SendPar Then rinfPC.int04ThresholdOverNWSendflg = mINT_OVER
+        If rinfPC.sgnNWReceivedPar > infSetting.int05_Network_ReceivedPar Then rinfPC.int05ThresholdOverNWReceivedflg = mINT_OVER
+        If rinfPC.sgnDiskIOPar > infSetting.int06_Disk_IOPar Then rinfPC.int06ThresholdOverDiskIOflg = mINT_OVER
 
     End Sub
 
@@ -1168,7 +1168,6 @@ Exit_Path:
     Private Function GetPerformance2DiskIdlePar() As Double
 
         Dim sngAvg As Double = 0
-        Dim sngPer As Double = 0
         Dim i As Integer = 0
         Dim intReci As Integer = 0
 
@@ -1197,8 +1196,7 @@ Exit_Path:
                 For i = 0 To 9
                     pSleepDoEvents(10)
                     'パフォーマンスカウンタを取得
-                    sngPer = minfDisk.NextValue()
-                    sngAvg = sngAvg + sngPer
+                    sngAvg = sngAvg + minfDisk.NextValue()
                     intReci = intReci + 1
                 Next
             Catch ex As Exception
@@ -1429,12 +1427,12 @@ Exit_Path:
                         ' The GB flag is set when free space is below the limit. A limit of 40
                         ' with 35.2 GiB free sets it.
                         If rInf(intDisk).intThresholdOverDriveGBNum > rInf(intDisk).sgnDriveFreeGB Then
-                            rInf(intDisk).intThresholdOverDriveGBflg = 1
+                            rInf(intDisk).intThresholdOverDriveGBflg = mINT_OVER
                         End If
                         ' The percent flag is set only when usage is strictly above the limit. 80
                         ' used with a limit of 80 does not set it.
                         If rInf(intDisk).sgnDrivePar > rInf(intDisk).intThresholdOverDriveParNum Then
-                            rInf(intDisk).intThresholdOverDriveParflg = 1
+                            rInf(intDisk).intThresholdOverDriveParflg = mINT_OVER
                         End If
 
                     Case DriveType.Network
@@ -1579,7 +1577,7 @@ Exit_Path:
             ' Primes the counter; only the second NextValue is used.
             pc.NextValue()
 
-            ts = TimeSpan.FromSeconds(pc.NextValue().ToString)
+            ts = TimeSpan.FromSeconds(pc.NextValue())
             pc.Dispose()
             ' Whole minutes since start, with seconds dropped: 3725 seconds give 62.
             lngRet = (ts.Days * 24 * 60) + (ts.Hours * 60) + ts.Minutes
@@ -1783,7 +1781,7 @@ Exit_Path:
         If IsNothing(infService) = True Then
             intCnt = 0
         Else
-            intCnt = pIn2Number(infService.Length)
+            intCnt = infService.Length
         End If
 
         If intCnt = 0 Then
@@ -1946,7 +1944,7 @@ Exit_Path:
                         Exit Do
                     End If
 
-                    If pIn2Number(datReader("ThresholdOverCPUflg")) = 0 Then
+                    If pIn2Number(datReader("ThresholdOverCPUflg")) = mINT_UNDER Then
 
                         rInfRecPC.int02ThresholdOverCPUNum = 0
 
@@ -1963,7 +1961,7 @@ Exit_Path:
                         End If
                     End If
 
-                    If pIn2Number(datReader("ThresholdOverMemoryflg")) = 0 Then
+                    If pIn2Number(datReader("ThresholdOverMemoryflg")) = mINT_UNDER Then
 
                         rInfRecPC.int03ThresholdOverMemoryNum = 0
                     Else
@@ -1978,7 +1976,7 @@ Exit_Path:
                         End If
                     End If
 
-                    If pIn2Number(datReader("ThresholdOverNWSendflg")) = 0 Then
+                    If pIn2Number(datReader("ThresholdOverNWSendflg")) = mINT_UNDER Then
 
                         rInfRecPC.int04ThresholdOverNWSendNum = 0
                     Else
@@ -1990,7 +1988,7 @@ Exit_Path:
                         End If
                     End If
 
-                    If pIn2Number(datReader("ThresholdOverNWReceivedflg")) = 0 Then
+                    If pIn2Number(datReader("ThresholdOverNWReceivedflg")) = mINT_UNDER Then
 
                         rInfRecPC.int05ThresholdOverNWReceivedNum = 0
                     Else
@@ -2002,7 +2000,7 @@ Exit_Path:
                         End If
                     End If
 
-                    If pIn2Number(datReader("ThresholdOverDiskIOflg")) = 0 Then
+                    If pIn2Number(datReader("ThresholdOverDiskIOflg")) = mINT_UNDER Then
 
                         rInfRecPC.int06ThresholdOverDiskIONum = 0
                     Else
@@ -2108,7 +2106,7 @@ Exit_Path:
                             'エラー回数を越えた 判定は抜ける
                             Exit Do
                         End If
-                        If pIn2Number(datReader("ThresholdOverDriveGBflg")) = 0 Then
+                        If pIn2Number(datReader("ThresholdOverDriveGBflg")) = mINT_UNDER Then
                             intRecNoDiskGBCount = 0
                         Else
                             intRecNoDiskGBCount = intRecNoDiskGBCount + 1
@@ -2119,7 +2117,7 @@ Exit_Path:
 
                         End If
 
-                        If pIn2Number(datReader("ThresholdOverDriveParflg")) = 0 Then
+                        If pIn2Number(datReader("ThresholdOverDriveParflg")) = mINT_UNDER Then
                             intRecNoDiskParCount = 0
                         Else
                             intRecNoDiskParCount = intRecNoDiskParCount + 1
