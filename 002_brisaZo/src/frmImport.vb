@@ -178,7 +178,6 @@ Public Class frmImport
         Dim strFilePathName As String
         Dim strReadLine As String
         Dim i As Integer = 0
-        Dim douWork As Double = 0
         Dim strTitle As String
         Dim strValue As String = ""
         Dim douValue As Double = 0
@@ -321,7 +320,7 @@ Public Class frmImport
         Dim lngDateNum As Long = CLng(basComm.pIn2Number(basComm.pIn2String(Now, False, mFORMAT_YMD_NUM, False)))
         Dim lngLoop As Long = 0
         Dim strCSVfile() As String = Nothing
-        Dim strFilePathName As String = ""
+        Dim strFileName As String = ""
         Dim bolImport As Boolean = False
         Dim rsCN As New System.Data.OleDb.OleDbCommand
         Dim rsDr As System.Data.OleDb.OleDbDataReader = Nothing
@@ -333,8 +332,8 @@ Public Class frmImport
         ' Cutoff for reimporting recorded files: seven days before now, cut back to midnight by
         ' formatting without the time and parsing again. A run at 15:30 on day D gives 00:00 on
         ' day D-7.
-        Dim dteBDate As Date = CDate(DateAdd(DateInterval.Day, -7, Now).ToString(mFORMAT_YMD))
-        Dim dteNow As Date = Now
+        Dim dteCutOffDate As Date = CDate(DateAdd(DateInterval.Day, -7, Now).ToString(mFORMAT_YMD))
+        Dim dteFileDate As Date = Now
 
         '---------------------------------------------------------------------------------
         lblMessageStatus.Text = " フォルダチェック中です..."
@@ -386,7 +385,7 @@ Public Class frmImport
                         Application.DoEvents()
                         ' History rows are keyed by the trimmed, upper-cased file name only. Files
                         ' with the same name in different subfolders share one row.
-                        strFilePathName = basFile.pGetFilePathName2FileNameNet(strCSVfile(lngLoop)).Trim.ToUpper
+                        strFileName = basFile.pGetFilePathName2FileNameNet(strCSVfile(lngLoop)).Trim.ToUpper
                         'Access接続
                         strSql = "Select "
                         strSql &= " file_ymd, rec_count "
@@ -394,7 +393,7 @@ Public Class frmImport
                         strSql &= " WHERE file_name = ? "
                         rsCN.CommandText = strSql
                         rsCN.Parameters.Clear()
-                        rsCN.Parameters.AddWithValue("@file_name", strFilePathName)
+                        rsCN.Parameters.AddWithValue("@file_name", strFileName)
                         rsDr = rsCN.ExecuteReader
                         If Not rsDr.HasRows() Then
                             lngRecordCount = -1
@@ -403,20 +402,20 @@ Public Class frmImport
                             rsDr.Read()
                             lngRecordCount = basComm.pIn2Number(rsDr("rec_count"))
                             lngFileDate = basComm.pIn2Number(rsDr("file_ymd"))
-                            ' dteNow starts as Now and is not reset for each file. Only this call
+                            ' dteFileDate starts as Now and is not reset for each file. Only this call
                             ' could change it before the cutoff test below.
-                            basComm.pInDateNum2Date(lngFileDate.ToString, dteNow)
+                            basComm.pInDateNum2Date(lngFileDate.ToString, dteFileDate)
                         End If
                         rsDr.Close()
                         ' A file is imported when it has no history row (count left at -1), when
-                        ' its stored file_ymd equals today's yyyyMMdd number, or when dteNow is on
+                        ' its stored file_ymd equals today's yyyyMMdd number, or when dteFileDate is on
                         ' or after the cutoff. Otherwise it is skipped.
                         If lngRecordCount = -1 Then
                             bolAccessFile = True
                         ElseIf lngFileDate = lngDateNum Then
                             '対象日は更新
                             bolAccessFile = True
-                        ElseIf dteNow >= dteBDate Then
+                        ElseIf dteFileDate >= dteCutOffDate Then
                             bolAccessFile = True
                         Else
                             bolAccessFile = False
@@ -459,9 +458,10 @@ Public Class frmImport
         Dim rsDr As System.Data.OleDb.OleDbDataReader = Nothing
         Dim strSql As String = ""
         Dim strMsg As String = ""
-        Dim strCSVColume() As String = Nothing
+        Dim strReadLine As String = ""
+        Dim strFileNamePart() As String = Nothing
         Dim strCSVWork() As String = Nothing
-        Dim strFilePathName As String = ""
+        Dim strFileName As String = ""
         Dim CSVFileSR As System.IO.StreamReader = Nothing
         Dim bolClose As Boolean = False
         Dim lngRecordCount As Integer = 0
@@ -474,12 +474,12 @@ Public Class frmImport
         Dim bolImport As Boolean = False
         '---------------------------------------------------------------------------------
 
-        strFilePathName = basFile.pGetFilePathName2FileNameNet(strFileFull).Trim.ToUpper
+        strFileName = basFile.pGetFilePathName2FileNameNet(strFileFull).Trim.ToUpper
         ' The upper-cased file name without ".CSV" must split on "_" into exactly three parts,
         ' otherwise the file is skipped. For "A_LOGBASE_B.CSV" this gives {"A","LOGBASE","B"}.
         ' Part 0 is stored as file_ymd and part 1 picks the target table.
-        strCSVColume = strFilePathName.Replace(".CSV", "").Split(Chr(95))
-        If strCSVColume.Length <> 3 Then Exit Function
+        strFileNamePart = strFileName.Replace(".CSV", "").Split("_"c)
+        If strFileNamePart.Length <> 3 Then Exit Function
         Try
             CSVFileSR = New System.IO.StreamReader(strFileFull, System.Text.Encoding.GetEncoding("Shift-JIS"))
             bolClose = True
@@ -487,14 +487,14 @@ Public Class frmImport
             With rsCN
                 .Connection = mMDBConn
             End With
-            Call PutLog("File : " & strFilePathName, True)
+            Call PutLog("File : " & strFileName, True)
             Do
-                strMsg = CSVFileSR.ReadLine
-                If strMsg <> "" Then
+                strReadLine = CSVFileSR.ReadLine
+                If strReadLine <> "" Then
                     bolImport = False
                     ' Fields are split on tabs, not commas. A line whose first field starts with
                     ' "#" is a comment, and empty lines are skipped.
-                    strCSVWork = strMsg.Split(vbTab)
+                    strCSVWork = strReadLine.Split(vbTab)
                     If strCSVWork(0).IndexOf("#") = 0 Then
                         'コメント行
                     Else
@@ -507,7 +507,7 @@ Public Class frmImport
                         dteDate = strCSVWork(0)
                         strComputerName = strCSVWork(1).ToUpper
 
-                        Select Case strCSVColume(1).ToUpper
+                        Select Case strFileNamePart(1).ToUpper
                             Case "LOGBASE"
 
                                 strSql = "Select "
@@ -647,7 +647,7 @@ Public Class frmImport
                         End Select
                     End If
                 End If
-            Loop Until strMsg Is Nothing
+            Loop Until strReadLine Is Nothing
             ' The history is written only when at least one new row was inserted. A file with only
             ' known rows leaves its history row, and so its file_ymd, unchanged.
             If lngImportCount <> 0 Then
@@ -658,7 +658,7 @@ Public Class frmImport
                 strSql &= " WHERE file_name     = ?"
                 rsCN.CommandText = strSql
                 rsCN.Parameters.Clear()
-                rsCN.Parameters.AddWithValue("@file_name", strFilePathName)
+                rsCN.Parameters.AddWithValue("@file_name", strFileName)
                 rsDr = rsCN.ExecuteReader
                 If Not rsDr.HasRows() Then
                     bolImport = True
@@ -692,9 +692,9 @@ Public Class frmImport
                     strSql &= " ,'" & basComm.pIn2String(Now, False, mFORMAT_YMDHMS, False) & "'"
                     strSql &= " ,?"
                     strSql &= " ) "
-                    rsCN.Parameters.AddWithValue("@file_name", strFilePathName)
+                    rsCN.Parameters.AddWithValue("@file_name", strFileName)
                     ' Part 0 of the file name, stored as text.
-                    rsCN.Parameters.AddWithValue("@file_ymd", strCSVColume(0))
+                    rsCN.Parameters.AddWithValue("@file_ymd", strFileNamePart(0))
                     rsCN.Parameters.AddWithValue("@mk_computer", strComputerName)
                     rsCN.Parameters.AddWithValue("@upd_computer", strComputerName)
 
@@ -708,7 +708,7 @@ Public Class frmImport
                     strSql &= " ,upd_computer   = ? "
                     strSql &= " Where file_name = ? "
                     rsCN.Parameters.AddWithValue("@upd_computer", strComputerName)
-                    rsCN.Parameters.AddWithValue("@file_name", strFilePathName)
+                    rsCN.Parameters.AddWithValue("@file_name", strFileName)
 
                 End If
                 rsCN.CommandText = strSql
@@ -741,14 +741,11 @@ Public Class frmImport
     ' 　備考：
     '--------------------------------------------------------------------------------
     Private Sub PutLog(ByVal strMsg As String, Optional ByVal bolHeaderSpace As Boolean = False)
-        Dim strPrev As String = Now.ToString(mFORMAT_YMDHMS)
-        Dim Header As String = ""
-        Dim strLine As String
-        strLine = strPrev & " : " & Header & strMsg
-        If bolHeaderSpace Then Header = "  "
+        Dim strHeader As String = ""
+        If bolHeaderSpace Then strHeader = "  "
         ' Line breaks are turned into periods so each message stays a single list item.
         strMsg = strMsg.Replace(vbCrLf, ".")
-        basCommForm.pAddListBoxItem(Header & strMsg, Me.lstLog, True, False, True, False, False, False, True)
+        basCommForm.pAddListBoxItem(strHeader & strMsg, Me.lstLog, True, False, True, False, False, False, True)
         Application.DoEvents()
     End Sub
 
