@@ -467,19 +467,15 @@ Partial Public Class frmSetting
 
         ' Enter and Esc are swallowed here, so the text box never acts on them; moving between
         ' fields on Enter is done by the form's KeyDown.
-        If e.KeyChar = ChrW(13) Or e.KeyChar = ChrW(27) Then e.Handled = True     'Enter, Esc
-
-        Return
+        If e.KeyChar = ChrW(Keys.Enter) Or e.KeyChar = ChrW(Keys.Escape) Then e.Handled = True
     End Sub
 
     Private Sub TextBoxHour_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtDiskIOHour.KeyPress, txtDriveCHour.KeyPress, txtCPUHour.KeyPress, txtMemoryHour.KeyPress, txtNWSendHour.KeyPress, txtNWReceivedHour.KeyPress
-        If e.KeyChar = ChrW(13) Or e.KeyChar = ChrW(27) Then e.Handled = True     'Enter, Esc
-        Return
+        If e.KeyChar = ChrW(Keys.Enter) Or e.KeyChar = ChrW(Keys.Escape) Then e.Handled = True
     End Sub
 
     Private Sub TextBoxMinute_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtCPUMinute.KeyPress, txtMemoryMinute.KeyPress, txtNWSendMinute.KeyPress, txtNWReceivedMinute.KeyPress, txtDiskIOMinute.KeyPress, txtDriveCMinute.KeyPress
-        If e.KeyChar = ChrW(13) Or e.KeyChar = ChrW(27) Then e.Handled = True     'Enter, Esc
-        Return
+        If e.KeyChar = ChrW(Keys.Enter) Or e.KeyChar = ChrW(Keys.Escape) Then e.Handled = True
     End Sub
 
     'MainTextBoxTextChanged()        
@@ -495,7 +491,6 @@ Partial Public Class frmSetting
 
         '値変更時() 
         If mbolTextValueChange = False Then
-            Dim objTxt1 As TextBox = CType(Me.ActiveControl, TextBox)
             lblChange.Visible = True
         Else
             ''コード値変更時(コードtext, 名称のセットをしない)
@@ -512,7 +507,6 @@ Partial Public Class frmSetting
 
         '値変更時() 
         If mbolTextValueChange = False Then
-            Dim objTxt1 As TextBox = CType(Me.ActiveControl, TextBox)
             lblChange.Visible = True
         Else
             ''コード値変更時(コードtext, 名称のセットをしない)
@@ -530,7 +524,6 @@ Partial Public Class frmSetting
 
         '値変更時() 
         If mbolTextValueChange = False Then
-            Dim objTxt1 As TextBox = CType(Me.ActiveControl, TextBox)
             lblChange.Visible = True
         Else
             ''コード値変更時(コードtext, 名称のセットをしない)
@@ -543,7 +536,6 @@ Partial Public Class frmSetting
     Private Sub TextBoxHeader_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtDISKOther_GB.GotFocus, txtDiskC_GB.GotFocus, txtDiskIO.GotFocus, txtDriveC.GotFocus, txtDriveOther.GotFocus, txtLanSpeedMaxMB.GotFocus, txtMemory.GotFocus, txtNWReceived.GotFocus, txtNWSend.GotFocus, txtPageingFile.GotFocus, _
             txtCPU.GotFocus, txtCount.GotFocus, txtMinute.GotFocus
         Dim strName As String = ""
-        Dim Flag As Boolean = True
 
         ' Any failure in the focus handling below is swallowed, so a focus change never raises an
         ' error.
@@ -581,7 +573,6 @@ Partial Public Class frmSetting
     '「txtDiskIOHour, txtDriveCHour」フォーカスを取得 
     Private Sub TextBoxHour_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtDiskIOHour.GotFocus, txtDriveCHour.GotFocus, txtCPUHour.GotFocus, txtMemoryHour.GotFocus, txtNWSendHour.GotFocus, txtNWReceivedHour.GotFocus
         Dim strName As String = ""
-        Dim Flag As Boolean = True
 
         Try
             Dim objTxt1 As TextBox = CType(Me.ActiveControl, TextBox)
@@ -615,7 +606,6 @@ Partial Public Class frmSetting
 
     Private Sub TextBoxMinute_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtCPUMinute.GotFocus, txtMemoryMinute.GotFocus, txtNWSendMinute.GotFocus, txtNWReceivedMinute.GotFocus, txtDiskIOMinute.GotFocus, txtDriveCMinute.GotFocus
         Dim strName As String = ""
-        Dim Flag As Boolean = True
 
         Try
             Dim objTxt1 As TextBox = CType(Me.ActiveControl, TextBox)
@@ -651,7 +641,6 @@ Partial Public Class frmSetting
     Private Sub TextBoxComm_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtLogDeleteMonth.GotFocus, TxtSMTPPort.GotFocus, TxtFromMailAddr.GotFocus, TxtSendtoMailAddr.GotFocus, TxtSMTPPass.GotFocus, TxtSMTPUser.GotFocus, TxtSMTPAddr.GotFocus
 
         Dim strName As String = ""
-        Dim Flag As Boolean = True
 
         Try
             Dim objTxt1 As TextBox = CType(Me.ActiveControl, TextBox)

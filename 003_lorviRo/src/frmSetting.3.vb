@@ -8,7 +8,6 @@ Partial Public Class frmSetting
     Private Function ChkFrom() As eRetCode
         ChkFrom = eRetCode.ok
         Dim str_Message As String = ""
-        Dim dbl_Value As Double = 0.0
         Dim obj_Ctrl As TextBox = Nothing
         Dim obj_min As TextBox = Nothing
         Dim I As Integer = 0
@@ -527,15 +526,13 @@ skip01:
         Dim sca() As System.ServiceProcess.ServiceController = Nothing
         Dim sc As System.ServiceProcess.ServiceController
         'サービスの一覧を取得する
-        Dim str_Name As String = ""
         lstServiceAll.Items.Clear()
         lstServiceAll.Sorted = False
         Try
             sca = System.ServiceProcess.ServiceController.GetServices()
             'コンピュータ上のサービスの表示名を一覧に追加する
             For Each sc In sca
-                str_Name = sc.DisplayName
-                lstServiceAll.Items.Add(str_Name)
+                lstServiceAll.Items.Add(sc.DisplayName)
             Next
         Catch ex As Exception
         End Try
