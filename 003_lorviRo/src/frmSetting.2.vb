@@ -355,7 +355,7 @@ Partial Public Class frmSetting
 
     'drag and drop() 
     Private Sub txtShareFolderLog_DragDrop(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles txtShareFolderLog.DragDrop
-        Dim strDropPass() As String = CType(e.Data.GetData(DataFormats.FileDrop), String())   'path
+        Dim strDropPath() As String = CType(e.Data.GetData(DataFormats.FileDrop), String())   'path
         Dim FileAtt As System.IO.FileAttributes
         Dim strMsg As String = ""
         Dim bolOK As Boolean = False
@@ -363,18 +363,18 @@ Partial Public Class frmSetting
         Application.DoEvents()
 
         '複数のファイルをチェックする()
-        If strDropPass.Length > 1 Then
+        If strDropPath.Length > 1 Then
             strMsg = "複数のフォルダは登録できません."
             MessageBox.Show(Me, strMsg, "確認", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Else
             'フォルダかファイルかを調べる
-            FileAtt = System.IO.File.GetAttributes(strDropPass(0))
+            FileAtt = System.IO.File.GetAttributes(strDropPath(0))
             If (FileAtt And System.IO.FileAttributes.Directory) = System.IO.FileAttributes.Directory Then
                 '共有フォルダのみ
-                If strDropPass(0).IndexOf(":\") > -1 Then
+                If strDropPath(0).IndexOf(":\") > -1 Then
                     strMsg = "共有フォルダ以外は登録できません."
                 Else
-                    txtShareFolderLog.Text = strDropPass(0)
+                    txtShareFolderLog.Text = strDropPath(0)
                     bolOK = True
                 End If
             Else
@@ -402,25 +402,25 @@ Partial Public Class frmSetting
         End If
     End Sub
     Private Sub txtShareFolderSetting_DragDrop(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles txtShareFolderSetting.DragDrop
-        Dim strDropPass() As String = CType(e.Data.GetData(DataFormats.FileDrop), String())   'path
+        Dim strDropPath() As String = CType(e.Data.GetData(DataFormats.FileDrop), String())   'path
         Dim FileAtt As System.IO.FileAttributes
         Dim strMsg As String = ""
         Dim bolOK As Boolean = False
 
         Application.DoEvents()
         '複数のファイルをチェックする()
-        If strDropPass.Length > 1 Then
+        If strDropPath.Length > 1 Then
             strMsg = "複数のフォルダは登録できません."
             MessageBox.Show(Me, strMsg, "確認", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Else
             'フォルダかファイルかを調べる
-            FileAtt = System.IO.File.GetAttributes(strDropPass(0))
+            FileAtt = System.IO.File.GetAttributes(strDropPath(0))
             If (FileAtt And System.IO.FileAttributes.Directory) = System.IO.FileAttributes.Directory Then
                 '共有フォルダのみ
-                If strDropPass(0).IndexOf(":\") > -1 Then
+                If strDropPath(0).IndexOf(":\") > -1 Then
                     strMsg = "共有フォルダ以外は登録できません."
                 Else
-                    txtShareFolderSetting.Text = strDropPass(0)
+                    txtShareFolderSetting.Text = strDropPath(0)
                     bolOK = True
                 End If
             Else

@@ -9,7 +9,7 @@ Partial Public Class frmSetting
         ChkFrom = eRetCode.ok
         Dim str_Message As String = ""
         Dim obj_Ctrl As TextBox = Nothing
-        Dim obj_min As TextBox = Nothing
+        Dim obj_Minute As TextBox = Nothing
         Dim I As Integer = 0
         Dim int_min As Integer = 50
         Dim int_MAX As Integer = 99
@@ -17,7 +17,7 @@ Partial Public Class frmSetting
         Dim bolException As Boolean = False
         ' The visibility of lblComm selects the mode; when it is hidden, only the numeric fields
         ' are checked and the folder and mail checks are skipped.
-        Dim bolCompornentVisible As Boolean = lblComm.Visible
+        Dim bolComm As Boolean = lblComm.Visible
         Dim bolSetSMTPFlg As Boolean = False
         Dim bolTime As Boolean = False
 
@@ -124,27 +124,27 @@ Partial Public Class frmSetting
                         ' fields is first range-checked alone and then checked with its minute
                         ' field.
                         obj_Ctrl = txtCPUHour
-                        obj_min = txtCPUMinute
+                        obj_Minute = txtCPUMinute
                     Case 25
                         bolTime = True
                         obj_Ctrl = txtMemoryHour
-                        obj_min = txtMemoryMinute
+                        obj_Minute = txtMemoryMinute
                     Case 26
                         bolTime = True
                         obj_Ctrl = txtNWSendHour
-                        obj_min = txtNWSendMinute
+                        obj_Minute = txtNWSendMinute
                     Case 27
                         bolTime = True
                         obj_Ctrl = txtNWReceivedHour
-                        obj_min = txtNWReceivedMinute
+                        obj_Minute = txtNWReceivedMinute
                     Case 28
                         bolTime = True
                         obj_Ctrl = txtDiskIOHour
-                        obj_min = txtDiskIOMinute
+                        obj_Minute = txtDiskIOMinute
                     Case 29
                         bolTime = True
                         obj_Ctrl = txtDriveCHour
-                        obj_min = txtDriveCMinute
+                        obj_Minute = txtDriveCMinute
 
                     Case Else
                         ' The loop ends at the first index with no Case, so indexes 30 to 40 are
@@ -169,7 +169,7 @@ Partial Public Class frmSetting
                     ' Hour and minute each allow 0 on their own (indexes 12 to 23), but not both
                     ' together; for example 0 hours 30 minutes passes, while 0 hours 0 minutes is
                     ' reported against the hour field.
-                    If pIn2Number(obj_Ctrl.Text) + pIn2Number(obj_min.Text) = 0 Then
+                    If pIn2Number(obj_Ctrl.Text) + pIn2Number(obj_Minute.Text) = 0 Then
                         str_Message = "時間・分の両方が0(Zero)です."
                     Else
                     End If
@@ -187,7 +187,7 @@ Partial Public Class frmSetting
                 End If
             Next
 skip01:
-            If bolCompornentVisible = False Then
+            If bolComm = False Then
             Else
 
                 ' An empty folder field is accepted without a check.
@@ -309,7 +309,7 @@ skip01:
     ''' </summary>
     Private Sub GetSetting()
         Dim recSetting As pinfSetting = New pinfSetting
-        Dim bolComPornentVisible As Boolean = lblComm.Visible
+        Dim bolComm As Boolean = lblComm.Visible
         Dim strServiceList() As String = Nothing
         Dim I As Integer = 0
         mbolReadData = True
@@ -317,8 +317,8 @@ skip01:
         ' With lblComm hidden, stored values come from pGetSetting and the check boxes and service
         ' list are filled too; otherwise all section flags are set True before pGetSettingComm,
         ' and the check boxes and service list keep their current state.
-        If bolComPornentVisible = False Then
-            pGetSetting(bolComPornentVisible, recSetting)
+        If bolComm = False Then
+            pGetSetting(bolComm, recSetting)
             ' Cleared here and set to the service count once the saved list is loaded below.
             lblServiceNum.Text = ""
         Else
@@ -366,7 +366,7 @@ skip01:
         txtMinute.Text = recSetting.int00_TimeInterValMinute.ToString
         txtCount.Text = recSetting.int01_Send_Err_Count.ToString
 
-        If bolComPornentVisible = False Then
+        If bolComm = False Then
             chkCPU.Checked = recSetting.bol02_COMM_CPU
             chkMemory.Checked = recSetting.bol03_COMM_MEMORY
             chkNWSend.Checked = recSetting.bol04_COMM_NETWORK_SEND
@@ -398,7 +398,7 @@ skip01:
         End If
 
         ' Runs in both modes, so the mail, folder and log fields are always reloaded.
-        pGetSettingMail(bolComPornentVisible, recSetting)
+        pGetSettingMail(bolComm, recSetting)
 
         txtLogDeleteMonth.Text = recSetting.int51_LogDeleteMonth.ToString
         ' The stored test result restores the OK label, so a test passed before saving still
@@ -426,7 +426,7 @@ skip01:
         UpdateSetting = eRetCode.failed
 
         Dim recSetting As pinfSetting = New pinfSetting
-        Dim bolComPornentVisible As Boolean = lblComm.Visible
+        Dim bolComm As Boolean = lblComm.Visible
         Dim I As Integer = 0
         Dim strSaveService() As String = Nothing
         recSetting.int02_CPUPar = pIn2Number(txtCPU.Text)
@@ -475,7 +475,7 @@ skip01:
 
         ' Check boxes and services are saved only when lblComm is hidden; otherwise the section
         ' flags keep the values New pinfSetting gives them.
-        If bolComPornentVisible = False Then
+        If bolComm = False Then
             recSetting.bol02_COMM_CPU = chkCPU.Checked
             recSetting.bol03_COMM_MEMORY = chkMemory.Checked
             recSetting.bol04_COMM_NETWORK_SEND = chkNWSend.Checked
@@ -510,7 +510,7 @@ skip01:
         End If
 
         ' The mode flag goes with the record, so the save follows the same mode as the load.
-        pRetVal = pSaveSetting(recSetting, bolComPornentVisible)
+        pRetVal = pSaveSetting(recSetting, bolComm)
 
         If pRetVal = eRetCode.failed Then
             Exit Function
